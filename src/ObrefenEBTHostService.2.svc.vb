@@ -115,7 +115,7 @@ Partial Public Class ObrefenEBTHostService
                         ' Each failed attempt is caught inside the loop, so an exception costs
                         ' one attempt and the loop goes on while attempts remain.
                         Try
-                            Dim task1 As Threading.Tasks.Task(Of String) = Threading.Tasks.Task.Factory.StartNew(Function() obrefenWebServiceClient.AdjustBenefit(monthlyFoodBenefitObj, SecurityAuthorization))
+                            Dim task1 As Threading.Tasks.Task(Of String) = Threading.Tasks.Task.Factory.StartNew(Function() obrefenWebServiceClient.AdjustBenefits(monthlyFoodBenefitObj, SecurityAuthorization))
                             ' Wait returns after the timeout without stopping the call, and an
                             ' unfinished call is treated as an empty result and retried. The
                             ' setting is in seconds, so 1.5 becomes 1500 ms.
@@ -248,7 +248,7 @@ Partial Public Class ObrefenEBTHostService
                         ' so any exception ends all attempts. The decrement in the handlers
                         ' does not lead to another try.
                         While (retryCtr > 0)
-                            Dim task1 As Threading.Tasks.Task(Of String) = Threading.Tasks.Task.Factory.StartNew(Function() obrefenWebServiceClient.AdjustBenefit(monthlyFoodBenefitObj, SecurityAuthorization))
+                            Dim task1 As Threading.Tasks.Task(Of String) = Threading.Tasks.Task.Factory.StartNew(Function() obrefenWebServiceClient.AdjustBenefits(monthlyFoodBenefitObj, SecurityAuthorization))
                             task1.Wait(Convert.ToInt32(timeoutCtr * 1000))
 
                             If (task1.IsCompleted) Then

@@ -108,7 +108,7 @@ Partial Public Class ObrefenEBTHostService
 
                     Try
 
-                        Dim res = Task.Factory.StartNew(Of ObrefenMISIntrfaceService.BenefitBalanceObject())(Function() obrefenObject.getBenefitBalance(benefitBalanceEntity.eWICCardNumber, benefitBalanceEntity.SearchStartDate, benefitBalanceEntity.SearchEndDate, benefitBalanceEntity.MaximumRequestedCount, benefitBalanceEntity.HouseholdId, obrefenSecurityAuthorization))
+                        Dim res = Task.Factory.StartNew(Of ObrefenMISIntrfaceService.BenefitBalanceObject())(Function() obrefenObject.getBenefitBalance(benefitBalanceEntity.HouseholdId, benefitBalanceEntity.eWICCardNumber, benefitBalanceEntity.SearchStartDate, benefitBalanceEntity.SearchEndDate, benefitBalanceEntity.MaximumRequestedCount, obrefenSecurityAuthorization))
                         ' The timeout parameter is in seconds: 2.5 becomes 2500. On timeout
                         ' the task is not cancelled, and its result is never read.
                         res.Wait(Convert.ToInt32(decTimeOut * 1000)) 'Time is in milli seconds
@@ -267,7 +267,7 @@ Partial Public Class ObrefenEBTHostService
                 Do While intRetryCount > 0
                     Try
 
-                        Dim res = Task.Factory.StartNew(Of BenefitBalanceObject())(Function() objService.getBenefitBalance(benefitBalanceEntity.eWICCardNumber, benefitBalanceEntity.SearchStartDate, benefitBalanceEntity.SearchEndDate, benefitBalanceEntity.MaximumRequestedCount, benefitBalanceEntity.HouseholdId, obrefenSecurityAuthorization))
+                        Dim res = Task.Factory.StartNew(Of BenefitBalanceObject())(Function() objService.getBenefitBalance(benefitBalanceEntity.HouseholdId, benefitBalanceEntity.eWICCardNumber, benefitBalanceEntity.SearchStartDate, True, benefitBalanceEntity.SearchEndDate, True, benefitBalanceEntity.MaximumRequestedCount, obrefenSecurityAuthorization))
                         res.Wait(Convert.ToInt32(decTimeOut * 1000)) 'Time is in milli seconds
                         Dim resArr As BenefitBalanceObject()
                         If res.IsCompleted Then

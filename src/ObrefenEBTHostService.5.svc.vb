@@ -79,7 +79,7 @@ Partial Public Class ObrefenEBTHostService
                 Dim misClient As New ObrefenMISIntrfaceService.MISInterfaceClient
                 While EBTHostRetryCount > 0
                     Try
-                        Dim call1 = Function() misClient.GetCardHoldersCards(misSecurity, householdId, eWICCardNUmber, searchStartDate, searchEndDate, cardStatusCode, cardholderTypeCode, maximumRequestedCount)
+                        Dim call1 = Function() misClient.GetCardHoldersCards(householdId, eWICCardNUmber, searchStartDate, searchEndDate, cardStatusCode, cardholderTypeCode, maximumRequestedCount, misSecurity)
                         Dim searchTask = Task.Factory.StartNew(call1)
                         searchTask.Wait(Convert.ToInt32(EBTHostTimeoutPeriod * 1000))
                         Dim searchResult As ObrefenMISIntrfaceService.CardholderSearchResultObject()
@@ -202,7 +202,7 @@ Partial Public Class ObrefenEBTHostService
                 While EBTHostRetryCount > 0
                     Try
                         Dim searchResult As CardholderSearchResultObject() = Nothing
-                        Dim call1 = Function() missvc.GetCardHoldersCards(soapSecurity, householdId, eWICCardNUmber, searchStartDate, searchEndDate, cardStatusCode, cardholderTypeCode, maximumRequestedCount)
+                        Dim call1 = Function() missvc.GetCardHoldersCards(householdId, eWICCardNUmber, searchStartDate, searchEndDate, cardStatusCode, cardholderTypeCode, maximumRequestedCount, soapSecurity)
                         Dim searchTask = Task.Factory.StartNew(call1)
                         searchTask.Wait(Convert.ToInt32(EBTHostTimeoutPeriod * 1000))
                         If searchTask.IsCompleted Then

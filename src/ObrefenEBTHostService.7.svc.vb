@@ -128,7 +128,7 @@ Partial Public Class ObrefenEBTHostService
                     Do While retries > 0
 
                         Try
-                            Dim obrefenTask = Task.Factory.StartNew(Function() obrefenObj.UpdateEBA(0, _
+                            Dim obrefenTask = Task.Factory.StartNew(Function() obrefenObj.UpdateEBA( _
                                                                                                 comm, _
                                                                                                 security_comm))
 
@@ -239,7 +239,7 @@ Partial Public Class ObrefenEBTHostService
                     obrefenObj.Url = ObrefenEndPointUrl
                     Do While retries > 0
                         Try
-                            Dim obrefenTask = Task.Factory.StartNew(Function() obrefenObj.UpdateEBA(0, _
+                            Dim obrefenTask = Task.Factory.StartNew(Function() obrefenObj.UpdateEBA( _
                                                                                                 comm, _
                                                                                                 security_comm))
 
@@ -450,9 +450,8 @@ Partial Public Class ObrefenEBTHostService
                     Try
 
 
-                        Dim obrefenTask = Task.Factory.StartNew(Function() obrefenObj.UnlockPIN(0, _
+                        Dim obrefenTask = Task.Factory.StartNew(Function() obrefenObj.UnlockPIN(householdId, _
                                                                                             eWICCardNumber, _
-                                                                                            householdId, _
                                                                                             security_comm))
 
                         obrefenTask.Wait(CInt(timeout * 1000))
@@ -538,9 +537,8 @@ Partial Public Class ObrefenEBTHostService
                 obrefenObj.Url = ObrefenEndPointUrl
                 Do While retries > 0
                     Try
-                        Dim obrefenTask = Task.Factory.StartNew(Function() obrefenObj.UnlockPIN(0, _
+                        Dim obrefenTask = Task.Factory.StartNew(Function() obrefenObj.UnlockPIN(householdId, _
                                                                                             eWICCardNumber, _
-                                                                                            householdId, _
                                                                                             security_comm))
 
 

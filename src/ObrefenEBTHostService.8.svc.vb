@@ -168,9 +168,10 @@ Partial Public Class ObrefenEBTHostService
 
         Try
 
-            ' Only this fixed session ID is accepted. Any other ID raises an exception, which the
-            ' Catch below turns into a service fault.
-            If Not sessionId.Equals(New Guid("11111111-2222-3333-4444-555555555555")) Then
+            ' Only the fixed disconnected session, which the reprocess (type 4) calls below require,
+            ' is accepted. Any other ID raises an exception, which the Catch below turns into a
+            ' service fault.
+            If Not sessionId.Equals(New Guid("02565710-22F4-41E3-961B-72445852E401")) Then
                 Throw New Exception("Session does not exist")
             End If
             Dim msgLogDataset As New TALMEBEX.Services.ObrefenEBTHost.Datasets.MessageLogDataset
@@ -239,9 +240,9 @@ Partial Public Class ObrefenEBTHostService
 
         Try
 
-            ' Only this fixed session ID is accepted. Any other ID is returned to the caller as a
-            ' service fault.
-            If Not sessionId.Equals(New Guid("11111111-2222-3333-4444-555555555555")) Then
+            ' Only the fixed disconnected session, which the reprocess (type 4) calls below require,
+            ' is accepted. Any other ID is returned to the caller as a service fault.
+            If Not sessionId.Equals(New Guid("02565710-22F4-41E3-961B-72445852E401")) Then
                 Throw New Exception("Session does not exist")
             End If
 

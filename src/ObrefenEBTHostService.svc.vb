@@ -215,7 +215,7 @@ Partial Public Class ObrefenEBTHostService
 
             'Validating the SessionId 
             If connectedType <> 4 Then
-                Using activeSessionService As New ActiveSessionService
+                Using activeSessionService As New ActiveSessionService.Services.ActiveSessionService
                     If Not activeSessionService.IsSessionExist(sessionID) Then
                         IsSessionTimeOut = True
                         Throw New Exception("Session does not exist")
@@ -302,7 +302,7 @@ Partial Public Class ObrefenEBTHostService
 
                         Try
 
-                            misTask = Task.Factory.StartNew(Of String)(Function() client.AddCardHolder(houseHoldID, eWICCardNumber, cardHolderTypeCd, incfID, cardholderPersonObject, securityAuthorizationObject))
+                            misTask = Task.Factory.StartNew(Of String)(Function() client.AddCardHolder(houseHoldID, eWICCardNumber, cardHolderTypeCd, cardholderPersonObject, securityAuthorizationObject))
 
                             misTask.Wait(CInt(defaultTimeout * 1000D))
 
@@ -427,7 +427,7 @@ Partial Public Class ObrefenEBTHostService
 
                         Try
 
-                            misTask = Task.Factory.StartNew(Of String)(Function() ws.AddCardHolder(houseHoldID, eWICCardNumber, cardHolderTypeCd, incfID, cardholderPersonObject, securityAuthorizationObject))
+                            misTask = Task.Factory.StartNew(Of String)(Function() ws.AddCardHolder(houseHoldID, eWICCardNumber, cardHolderTypeCd, cardholderPersonObject, securityAuthorizationObject))
                             misTask.Wait(CInt(defaultTimeout * 1000D))
 
                             If misTask.IsCompleted Then
@@ -597,7 +597,7 @@ Partial Public Class ObrefenEBTHostService
 
             'Validating the SessionId 
             If connectedType <> 4 Then
-                Using activeSessionService As New ActiveSessionService
+                Using activeSessionService As New ActiveSessionService.Services.ActiveSessionService
                     If Not activeSessionService.IsSessionExist(sessionID) Then
                         IsSessionTimeOut = True
                         Throw New Exception("Session does not exist")
@@ -646,7 +646,7 @@ Partial Public Class ObrefenEBTHostService
 
             'Validating the SessionId 
             If connectedType <> 4 Then
-                Using activeSessionService As New ActiveSessionService
+                Using activeSessionService As New ActiveSessionService.Services.ActiveSessionService
                     If Not activeSessionService.IsSessionExist(sessionID) Then
                         IsSessionTimeOut = True
                         Throw New Exception("Session does not exist")

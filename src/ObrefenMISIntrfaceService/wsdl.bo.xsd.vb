@@ -590,4 +590,448 @@ Namespace ObrefenMISIntrfaceService
         End Sub
     End Class
 
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.34283"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.fns.usda.gov/wic")>  _
+    Public Class FoodBenefitObject
+        Inherits Object
+        Implements System.ComponentModel.INotifyPropertyChanged
+
+        Private categoryCodeField As String
+
+        Private subcategoryCodeField As String
+
+        Private benefitQuantityField As Decimal
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=0)>  _
+        Public Property CategoryCode() As String
+            Get
+                Return Me.categoryCodeField
+            End Get
+            Set
+                Me.categoryCodeField = value
+                Me.RaisePropertyChanged("CategoryCode")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=1)>  _
+        Public Property SubcategoryCode() As String
+            Get
+                Return Me.subcategoryCodeField
+            End Get
+            Set
+                Me.subcategoryCodeField = value
+                Me.RaisePropertyChanged("SubcategoryCode")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=2)>  _
+        Public Property BenefitQuantity() As Decimal
+            Get
+                Return Me.benefitQuantityField
+            End Get
+            Set
+                Me.benefitQuantityField = value
+                Me.RaisePropertyChanged("BenefitQuantity")
+            End Set
+        End Property
+
+        Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
+
+        Protected Sub RaisePropertyChanged(ByVal propertyName As String)
+            RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs(propertyName))
+        End Sub
+    End Class
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.34283"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.fns.usda.gov/wic")>  _
+    Public Class HeadOfHouseholdPersonObject
+        Inherits Object
+        Implements System.ComponentModel.INotifyPropertyChanged
+
+        Private firstNameField As String
+
+        Private lastNameField As String
+
+        Private middleInitialField As String
+
+        Private emailAddressField As String
+
+        Private dateOfBirthField As Date
+
+        Private dateOfBirthFieldSpecified As Boolean
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=0)>  _
+        Public Property FirstName() As String
+            Get
+                Return Me.firstNameField
+            End Get
+            Set
+                Me.firstNameField = value
+                Me.RaisePropertyChanged("FirstName")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=1)>  _
+        Public Property LastName() As String
+            Get
+                Return Me.lastNameField
+            End Get
+            Set
+                Me.lastNameField = value
+                Me.RaisePropertyChanged("LastName")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=2)>  _
+        Public Property MiddleInitial() As String
+            Get
+                Return Me.middleInitialField
+            End Get
+            Set
+                Me.middleInitialField = value
+                Me.RaisePropertyChanged("MiddleInitial")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=3)>  _
+        Public Property EmailAddress() As String
+            Get
+                Return Me.emailAddressField
+            End Get
+            Set
+                Me.emailAddressField = value
+                Me.RaisePropertyChanged("EmailAddress")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, DataType:="date", Order:=4)>  _
+        Public Property DateOfBirth() As Date
+            Get
+                Return Me.dateOfBirthField
+            End Get
+            Set
+                Me.dateOfBirthField = value
+                Me.RaisePropertyChanged("DateOfBirth")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property DateOfBirthSpecified() As Boolean
+            Get
+                Return Me.dateOfBirthFieldSpecified
+            End Get
+            Set
+                Me.dateOfBirthFieldSpecified = value
+                Me.RaisePropertyChanged("DateOfBirthSpecified")
+            End Set
+        End Property
+
+        Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
+
+        Protected Sub RaisePropertyChanged(ByVal propertyName As String)
+            RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs(propertyName))
+        End Sub
+    End Class
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.34283"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.fns.usda.gov/wic")>  _
+    Public Class HouseholdMailingAddressObject
+        Inherits Object
+        Implements System.ComponentModel.INotifyPropertyChanged
+
+        Private addressLine1Field As String
+
+        Private addressLine2Field As String
+
+        Private cityField As String
+
+        Private stateAbbreviationField As String
+
+        Private zIPCodeField As String
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=0)>  _
+        Public Property AddressLine1() As String
+            Get
+                Return Me.addressLine1Field
+            End Get
+            Set
+                Me.addressLine1Field = value
+                Me.RaisePropertyChanged("AddressLine1")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=1)>  _
+        Public Property AddressLine2() As String
+            Get
+                Return Me.addressLine2Field
+            End Get
+            Set
+                Me.addressLine2Field = value
+                Me.RaisePropertyChanged("AddressLine2")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=2)>  _
+        Public Property City() As String
+            Get
+                Return Me.cityField
+            End Get
+            Set
+                Me.cityField = value
+                Me.RaisePropertyChanged("City")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=3)>  _
+        Public Property StateAbbreviation() As String
+            Get
+                Return Me.stateAbbreviationField
+            End Get
+            Set
+                Me.stateAbbreviationField = value
+                Me.RaisePropertyChanged("StateAbbreviation")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=4)>  _
+        Public Property ZIPCode() As String
+            Get
+                Return Me.zIPCodeField
+            End Get
+            Set
+                Me.zIPCodeField = value
+                Me.RaisePropertyChanged("ZIPCode")
+            End Set
+        End Property
+
+        Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
+
+        Protected Sub RaisePropertyChanged(ByVal propertyName As String)
+            RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs(propertyName))
+        End Sub
+    End Class
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.34283"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.fns.usda.gov/wic")>  _
+    Public Class HouseholdObject
+        Inherits Object
+        Implements System.ComponentModel.INotifyPropertyChanged
+
+        Private householdIDField As String
+
+        Private householdStatusCodeField As String
+
+        Private householdTypeCodeField As String
+
+        Private headOfHouseholdPersonObjectField As HeadOfHouseholdPersonObject
+
+        Private householdMailingAddressObjectField As HouseholdMailingAddressObject
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=0)>  _
+        Public Property HouseholdID() As String
+            Get
+                Return Me.householdIDField
+            End Get
+            Set
+                Me.householdIDField = value
+                Me.RaisePropertyChanged("HouseholdID")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=1)>  _
+        Public Property HouseholdStatusCode() As String
+            Get
+                Return Me.householdStatusCodeField
+            End Get
+            Set
+                Me.householdStatusCodeField = value
+                Me.RaisePropertyChanged("HouseholdStatusCode")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=2)>  _
+        Public Property HouseholdTypeCode() As String
+            Get
+                Return Me.householdTypeCodeField
+            End Get
+            Set
+                Me.householdTypeCodeField = value
+                Me.RaisePropertyChanged("HouseholdTypeCode")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=3)>  _
+        Public Property HeadOfHouseholdPersonObject() As HeadOfHouseholdPersonObject
+            Get
+                Return Me.headOfHouseholdPersonObjectField
+            End Get
+            Set
+                Me.headOfHouseholdPersonObjectField = value
+                Me.RaisePropertyChanged("HeadOfHouseholdPersonObject")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=4)>  _
+        Public Property HouseholdMailingAddressObject() As HouseholdMailingAddressObject
+            Get
+                Return Me.householdMailingAddressObjectField
+            End Get
+            Set
+                Me.householdMailingAddressObjectField = value
+                Me.RaisePropertyChanged("HouseholdMailingAddressObject")
+            End Set
+        End Property
+
+        Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
+
+        Protected Sub RaisePropertyChanged(ByVal propertyName As String)
+            RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs(propertyName))
+        End Sub
+    End Class
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.0.30319.34283"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.fns.usda.gov/wic")>  _
+    Public Class SecurityAuthorizationObject
+        Inherits Object
+        Implements System.ComponentModel.INotifyPropertyChanged
+
+        Private eWICSystemIDField As Short
+
+        Private messageTypeField As String
+
+        Private messageVersionField As String
+
+        Private wICStateAgencyIDField As String
+
+        Private wICMISSystemIDField As Short
+
+        Private workstationIDField As String
+
+        Private usernameField As String
+
+        Private messageDateAndTimeField As Date
+
+        Private securityTokenField As String
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=0)>  _
+        Public Property eWICSystemID() As Short
+            Get
+                Return Me.eWICSystemIDField
+            End Get
+            Set
+                Me.eWICSystemIDField = value
+                Me.RaisePropertyChanged("eWICSystemID")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=1)>  _
+        Public Property MessageType() As String
+            Get
+                Return Me.messageTypeField
+            End Get
+            Set
+                Me.messageTypeField = value
+                Me.RaisePropertyChanged("MessageType")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=2)>  _
+        Public Property MessageVersion() As String
+            Get
+                Return Me.messageVersionField
+            End Get
+            Set
+                Me.messageVersionField = value
+                Me.RaisePropertyChanged("MessageVersion")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=3)>  _
+        Public Property WICStateAgencyID() As String
+            Get
+                Return Me.wICStateAgencyIDField
+            End Get
+            Set
+                Me.wICStateAgencyIDField = value
+                Me.RaisePropertyChanged("WICStateAgencyID")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=4)>  _
+        Public Property WICMISSystemID() As Short
+            Get
+                Return Me.wICMISSystemIDField
+            End Get
+            Set
+                Me.wICMISSystemIDField = value
+                Me.RaisePropertyChanged("WICMISSystemID")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=5)>  _
+        Public Property WorkstationID() As String
+            Get
+                Return Me.workstationIDField
+            End Get
+            Set
+                Me.workstationIDField = value
+                Me.RaisePropertyChanged("WorkstationID")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=6)>  _
+        Public Property Username() As String
+            Get
+                Return Me.usernameField
+            End Get
+            Set
+                Me.usernameField = value
+                Me.RaisePropertyChanged("Username")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=7)>  _
+        Public Property MessageDateAndTime() As Date
+            Get
+                Return Me.messageDateAndTimeField
+            End Get
+            Set
+                Me.messageDateAndTimeField = value
+                Me.RaisePropertyChanged("MessageDateAndTime")
+            End Set
+        End Property
+
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, Order:=8)>  _
+        Public Property SecurityToken() As String
+            Get
+                Return Me.securityTokenField
+            End Get
+            Set
+                Me.securityTokenField = value
+                Me.RaisePropertyChanged("SecurityToken")
+            End Set
+        End Property
+
+        Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
+
+        Protected Sub RaisePropertyChanged(ByVal propertyName As String)
+            RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs(propertyName))
+        End Sub
+    End Class
+
 End Namespace

@@ -1,0 +1,82 @@
+Imports System.IO
+Imports System.IO.Compression
+Imports System.Runtime.Serialization
+
+<Collection("Service")>
+Public Class ServiceTests
+
+    Private ReadOnly fixture As HostFixture
+    Private ReadOnly service As IObrefenEBTHostService
+
+    Public Sub New(ByVal fixture As HostFixture)
+        Me.fixture = fixture
+        service = fixture.Service
+    End Sub
+
+    <Fact>
+    Public Sub CreateEBA_Disconnected_StoresTheHouseholdAsACompressedDiffgram()
+        Dim id As String = NewId()
+        Dim response = service.CreateEBA(HostFixture.Session, 2, id, Guid.NewGuid(), NewHousehold(id, "Ann"), Security("1000"))
+
+        Assert.Equal("", response.result)
+        Dim diffgram = DirectCast(HostFixture.Execute("SELECT diffgram FROM laptopdiffgram WHERE datasetnm = 'CreateEBA' AND datasetversion = @p0", id), Byte())
+        Using unzipped As New GZipStream(New MemoryStream(diffgram), CompressionMode.Decompress)
+            Dim entity = DirectCast(New DataContractSerializer(GetType(EBAEntity)).ReadObject(unzipped), EBAEntity)
+            Assert.Equal(id, entity.Household.HouseholdID)
+            Assert.Equal("Ann", entity.Household.HeadOfHouseholdPerson.FirstName)
+        End Using
+        Assert.False(fixture.Stub.Households.ContainsKey(id))
+    End Sub
+
+    <Fact>
+    Public Sub CreateEBA_UnknownSession_FaultsWithoutAnErrorRow()
+        Dim errorRows = HostFixture.Execute("SELECT count(*) FROM errorlog")
+
+        Dim fault = Assert.Throws(Of FaultException(Of TALMEBEXServiceException))(
+            Function() service.CreateEBA(Guid.NewGuid(), 1, "1", Guid.NewGuid(), NewHousehold(NewId(), "Ann"), Security("1000")))
+
+        Assert.Equal("Session does not exist", fault.Reason.ToString())
+        Assert.Equal(errorRows, HostFixture.Execute("SELECT count(*) FROM errorlog"))
+    End Sub
+
+    <Fact>
+    Public Sub CreateEBA_HostUnreachable_Returns9999AndLogsTheRequestAndErrors()
+        Dim id As String = NewId(), incf As Guid = Guid.NewGuid()
+        Dim lastError = HostFixture.Execute("SELECT coalesce(max(id), 0) FROM errorlog")
+        fixture.Stub.Stop()
+        Dim response As EBTHostResponse(Of String)
+        Try
+            response = service.CreateEBA(HostFixture.Session, 1, "1", incf, NewHousehold(id, "Ann"), Security("1000"))
+        Finally
+            fixture.Stub.Start()
+        End Try
+
+        Assert.Equal("9999", response.result)
+        Assert.Equal(1L, HostFixture.Execute("SELECT count(*) FROM ebtmessagelog WHERE incf_id = @p0 AND ebtmessagecontentsxml LIKE '%' || @p1 || '%'", incf, id))
+        Assert.Equal("A", HostFixture.Execute("SELECT string_agg(trim(r.dispositioncd), ',') FROM ebtmessagelogresponse r JOIN ebtmessagelog l ON l.id = r.ebtml_id WHERE l.incf_id = @p0", incf))
+        Assert.Equal("1 error id, more than one row", HostFixture.Execute(
+            "SELECT count(DISTINCT errorid) || ' error id, ' || CASE WHEN count(*) > 1 THEN 'more than one row' ELSE 'one row' END FROM errorlog WHERE id > @p0", lastError))
+    End Sub
+
+    <Theory, InlineData(True), InlineData(False)>
+    Public Sub SignOnAndCreateEBA_EitherClient_UseTheStubsTokenAndSignOnAgainForOneItDidNotIssue(ByVal serviceReference As Boolean)
+        HostFixture.UseServiceReference(serviceReference)
+        Try
+            Dim token As String = service.SignOn(HostFixture.Session, 1, "", "").result
+            Dim id As String = NewId(), other As String = NewId()
+
+            Dim created = service.CreateEBA(HostFixture.Session, 1, "1", Guid.NewGuid(), NewHousehold(id, "Ann"), Security("1000", token))
+            Dim renewed = service.CreateEBA(HostFixture.Session, 1, "1", Guid.NewGuid(), NewHousehold(other, "Bob"), Security("1000", "not-issued"))
+
+            Assert.False(String.IsNullOrEmpty(token))
+            Assert.Equal("0000", created.result)
+            Assert.Equal(token, created.SecurityToken)
+            Assert.Equal("0000", renewed.result)
+            Assert.NotEqual("not-issued", renewed.SecurityToken)
+            Assert.Equal("Bob", fixture.Stub.Households(other).Element("HeadOfHouseholdPersonObject").Element("FirstName").Value)
+        Finally
+            HostFixture.UseServiceReference(False)
+        End Try
+    End Sub
+
+End Class
