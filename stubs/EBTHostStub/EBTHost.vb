@@ -90,9 +90,10 @@ Public Class EBTHost
                 Return XmlConvert.ToString(tokens.Remove(Text(request, "SessionID")))
         End Select
 
-        Dim card As String = Text(request, "eWICCardNumber")
+        Dim card As String = If(Text(request, "eWICCardNumber"), Text(Child(request, "MonthlyFoodBenefitObject"), "eWICCardNumber"))
         If Not tokens.Contains(Text(Child(request, "SecurityAuthorizationObject"), "SecurityToken")) Then
-            Return If(request.Name.LocalName.StartsWith("Get"), Row(request, "0003"), "0003")
+            If request.Name.LocalName.StartsWith("Get") Then Return Row(request, "0003")
+            Return "0003"
         End If
 
         Select Case request.Name.LocalName

@@ -79,4 +79,44 @@ Public Class ServiceTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ReturnCodes_0018CountsAsSuccessAndAnyOtherCodeEndsTheTriesAtOnce()
+        Dim incf As Guid = Guid.NewGuid(), id As String = NewId()
+        Dim token As String = service.SignOn(HostFixture.Session, 1, "", "").result
+        service.CreateEBA(HostFixture.Session, 1, "1", Guid.NewGuid(), NewHousehold(id, "Ann"), Security("1000", token))
+
+        Dim again = service.CreateEBA(HostFixture.Session, 1, "1", incf, NewHousehold(id, "Ann"), Security("1000", token))
+        Dim requests As Integer = fixture.Stub.Requests
+        Dim unknown = service.UpdateEBA(HostFixture.Session, 1, "1", incf, NewHousehold(NewId(), "Ann"), Security("1100", token))
+
+        Assert.Equal("0018", again.result)
+        Assert.Equal("0007", unknown.result)
+        Assert.Equal(requests + 1, fixture.Stub.Requests)
+        Assert.Equal("1000:S:0018,1100:A:0007", HostFixture.Execute(
+            "SELECT string_agg(l.ebtmessagetypecd || ':' || trim(r.dispositioncd) || ':' || r.ebthostreturncd, ',' ORDER BY l.ebtmessagetypecd) " &
+            "FROM ebtmessagelog l JOIN ebtmessagelogresponse r ON r.ebtml_id = l.id WHERE l.incf_id = @p0", incf))
+    End Sub
+
+    <Fact>
+    Public Sub Reprocess_AcceptsOnlyTheDisconnectedSessionAndWritesNoMessageLog()
+        Dim incf As Guid = Guid.NewGuid(), id As String = NewId()
+
+        Dim fault = Assert.Throws(Of FaultException(Of TALMEBEXServiceException))(
+            Function() service.CreateEBA(HostFixture.Session, 4, "1", incf, NewHousehold(id, "Ann"), Security("1000")))
+        Dim reprocessed = service.CreateEBA(HostFixture.DisconnectedSession, 4, "1", incf, NewHousehold(id, "Ann"), Security("1000"))
+
+        Assert.Equal("Session does not exist", fault.Reason.ToString())
+        Assert.Equal("0000", reprocessed.result)
+        Assert.True(fixture.Stub.Households.ContainsKey(id))
+        Assert.Equal(0L, HostFixture.Execute("SELECT count(*) FROM ebtmessagelog WHERE incf_id = @p0", incf))
+    End Sub
+
+    <Fact>
+    Public Sub SignOff_UnknownSession_FaultCarriesTheLoggedErrorId()
+        Dim fault = Assert.Throws(Of FaultException(Of TALMEBEXServiceException))(Function() service.SignOff(Guid.NewGuid(), "token"))
+
+        Assert.Equal("Session does not exist", HostFixture.Execute(
+            "SELECT message FROM errorlog WHERE errorid = @p0 AND description = 'WCF Services - SignOff'", fault.Detail.ErrorId))
+    End Sub
+
 End Class
