@@ -1,4 +1,4 @@
-Imports System.IO
+' Stand-in for the EBT host (see EBTHost below); not the real card processor.
 Imports System.Net
 Imports System.Threading
 Imports System.Xml
@@ -62,9 +62,7 @@ Public Class EBTHost
             Dim reply As XElement
             Try
                 Dim body As XElement = XDocument.Load(context.Request.InputStream).Root.Element(Soap + "Body").Elements().First()
-                SyncLock tokens
-                    reply = New XElement(Ns2 + (body.Name.LocalName & "Response"), New XElement(body.Name.LocalName & "Result", Answer(body)))
-                End SyncLock
+                reply = New XElement(Ns2 + (body.Name.LocalName & "Response"), New XElement(body.Name.LocalName & "Result", Answer(body)))
             Catch ex As Exception
                 context.Response.StatusCode = 500
                 reply = New XElement(Soap + "Fault", New XElement("faultcode", "soap:Server"), New XElement("faultstring", ex.Message))

@@ -1,3 +1,4 @@
+' Stand-in for the EBT host: starts EBTHost from the command line.
 Imports System.Configuration
 Imports System.Threading
 

@@ -1,14 +1,5 @@
 ''' <summary>One test a job of ObrefenEBTHostService, against the EBT host stub.</summary>
-<Collection("Service")>
-Public Class JobTests
-
-    Private ReadOnly fixture As HostFixture
-    Private ReadOnly service As IObrefenEBTHostService
-
-    Public Sub New(ByVal fixture As HostFixture)
-        Me.fixture = fixture
-        service = fixture.Service
-    End Sub
+Partial Public Class ServiceTests
 
     Private Shared Function ActiveCardMessage(ByVal card As String) As Object
         Return HostFixture.Execute("SELECT lastmessagetypecd FROM activecard WHERE ewiccardnumber = @p0", card)

@@ -3,7 +3,7 @@ Imports System.IO.Compression
 Imports System.Runtime.Serialization
 
 <Collection("Service")>
-Public Class ServiceTests
+Partial Public Class ServiceTests
 
     Private ReadOnly fixture As HostFixture
     Private ReadOnly service As IObrefenEBTHostService
