@@ -24,9 +24,27 @@ Public Class HostFixture
         Service = New ChannelFactory(Of IObrefenEBTHostService)(New BasicHttpBinding(), host.Description.Endpoints(0).Address).CreateChannel()
     End Sub
 
-    ''' <summary>Picks the host client: True the WCF service reference, False the ASMX proxy.</summary>
-    Public Shared Sub UseServiceReference(ByVal value As Boolean)
-        TALMEBEX.ObrefenEBTHost.Services.My.MySettings.Default("UseServiceReference") = value
+    ''' <summary>
+    ''' Runs a test through one host client: True the WCF service reference, False the ASMX proxy,
+    ''' which is the default again afterwards.
+    ''' </summary>
+    Public Shared Sub WithClient(ByVal serviceReference As Boolean, ByVal test As Action)
+        TALMEBEX.ObrefenEBTHost.Services.My.MySettings.Default("UseServiceReference") = serviceReference
+        Try
+            test()
+        Finally
+            TALMEBEX.ObrefenEBTHost.Services.My.MySettings.Default("UseServiceReference") = False
+        End Try
+    End Sub
+
+    ''' <summary>Makes the calls while the EBT host is down, then brings it back up.</summary>
+    Public Sub WhileHostDown(ByVal calls As Action)
+        Stub.Stop()
+        Try
+            calls()
+        Finally
+            Stub.Start()
+        End Try
     End Sub
 
     Public Shared Function Execute(ByVal sql As String, ByVal ParamArray values() As Object) As Object

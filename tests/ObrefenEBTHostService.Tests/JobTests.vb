@@ -7,14 +7,11 @@ Partial Public Class ServiceTests
 
     <Theory, InlineData(True), InlineData(False)>
     Public Sub SignOff_EitherClient_TrueForATokenTheStubIssued(ByVal serviceReference As Boolean)
-        HostFixture.UseServiceReference(serviceReference)
-        Try
+        HostFixture.WithClient(serviceReference, Sub()
             Dim token As String = service.SignOn(HostFixture.Session, 1, "", "").result
 
             Assert.True(service.SignOff(HostFixture.Session, token))
-        Finally
-            HostFixture.UseServiceReference(False)
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
@@ -57,8 +54,7 @@ Partial Public Class ServiceTests
 
     <Theory, InlineData(True), InlineData(False)>
     Public Sub AdjustBenefits_AllThreeForms_ThenGetBenefitBalanceReturnsWhatWasAdjusted(ByVal serviceReference As Boolean)
-        HostFixture.UseServiceReference(serviceReference)
-        Try
+        HostFixture.WithClient(serviceReference, Sub()
             Dim id As String = NewId(), card As String = NewId()
             CreateHouseholdWithCard(service, id, card)
 
@@ -76,9 +72,7 @@ Partial Public Class ServiceTests
             Else
                 Assert.Equal({"01-01 01/001=5", "02-01 02/001=4", "03-01 03/001=5"}, lines)
             End If
-        Finally
-            HostFixture.UseServiceReference(False)
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
@@ -129,14 +123,11 @@ Partial Public Class ServiceTests
     Public Sub ResendMessages_OnceTheHostIsUp_SendsTheFailedMessagesOldestFirst()
         HostFixture.Execute("DELETE FROM ebtmessagelogresponse; DELETE FROM ebtmessagelog")
         Dim incf As Guid = Guid.NewGuid(), id As String = NewId(), card As String = NewId()
-        fixture.Stub.Stop()
-        Try
+        fixture.WhileHostDown(Sub()
             Assert.Equal("9999", service.CreateEBA(HostFixture.Session, 1, "1", incf, NewHousehold(id, "Ann"), Security("1000")).result)
             Assert.Equal("9999", service.AddCardHolder(HostFixture.Session, 1, "1", incf, id, card, "P", NewPerson("Ann"), Security("1300")).result)
             Assert.Equal("9999", service.AdjustBenefits(HostFixture.Session, 1, "1", incf, NewBenefit(id, card, 7, #1/1/2027#, "01", 2), Security("2000")).result)
-        Finally
-            fixture.Stub.Start()
-        End Try
+        End Sub)
 
         Dim sent As Long = service.ResendMessages(HostFixture.DisconnectedSession)
 
@@ -152,12 +143,9 @@ Partial Public Class ServiceTests
     Public Sub ResendMessagesForIncomeFamily_ResendsTheFamilysBenefitAdjustment()
         Dim incf As Guid = Guid.NewGuid(), id As String = NewId(), card As String = NewId()
         CreateHouseholdWithCard(service, id, card)
-        fixture.Stub.Stop()
-        Try
+        fixture.WhileHostDown(Sub()
             Assert.Equal("9999", service.AdjustBenefits(HostFixture.Session, 1, "1", incf, NewBenefit(id, card, 8, #1/1/2027#, "01", 2), Security("2000")).result)
-        Finally
-            fixture.Stub.Start()
-        End Try
+        End Sub)
 
         Assert.Equal(1000L, service.ResendMessages(HostFixture.DisconnectedSession, incf))
         Assert.True(fixture.Stub.Benefits.ContainsKey(card & "|8"))

@@ -43,13 +43,10 @@ Partial Public Class ServiceTests
     Public Sub CreateEBA_HostUnreachable_Returns9999AndLogsTheRequestAndErrors()
         Dim id As String = NewId(), incf As Guid = Guid.NewGuid()
         Dim lastError = HostFixture.Execute("SELECT coalesce(max(id), 0) FROM errorlog")
-        fixture.Stub.Stop()
-        Dim response As EBTHostResponse(Of String)
-        Try
+        Dim response As EBTHostResponse(Of String) = Nothing
+        fixture.WhileHostDown(Sub()
             response = service.CreateEBA(HostFixture.Session, 1, "1", incf, NewHousehold(id, "Ann"), Security("1000"))
-        Finally
-            fixture.Stub.Start()
-        End Try
+        End Sub)
 
         Assert.Equal("9999", response.result)
         Assert.Equal(1L, HostFixture.Execute("SELECT count(*) FROM ebtmessagelog WHERE incf_id = @p0 AND ebtmessagecontentsxml LIKE '%' || @p1 || '%'", incf, id))
@@ -60,8 +57,7 @@ Partial Public Class ServiceTests
 
     <Theory, InlineData(True), InlineData(False)>
     Public Sub SignOnAndCreateEBA_EitherClient_UseTheStubsTokenAndSignOnAgainForOneItDidNotIssue(ByVal serviceReference As Boolean)
-        HostFixture.UseServiceReference(serviceReference)
-        Try
+        HostFixture.WithClient(serviceReference, Sub()
             Dim token As String = service.SignOn(HostFixture.Session, 1, "", "").result
             Dim id As String = NewId(), other As String = NewId()
 
@@ -74,9 +70,7 @@ Partial Public Class ServiceTests
             Assert.Equal("0000", renewed.result)
             Assert.NotEqual("not-issued", renewed.SecurityToken)
             Assert.Equal("Bob", fixture.Stub.Households(other).Element("HeadOfHouseholdPersonObject").Element("FirstName").Value)
-        Finally
-            HostFixture.UseServiceReference(False)
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
