@@ -116,8 +116,8 @@ Partial Public Class ObrefenEBTHostService
                         ' one attempt and the loop goes on while attempts remain.
                         Try
                             Dim task1 As Threading.Tasks.Task(Of String) = Threading.Tasks.Task.Factory.StartNew(Function() obrefenWebServiceClient.AdjustBenefits(monthlyFoodBenefitObj, SecurityAuthorization))
-                            ' Wait returns after the timeout without stopping the call, and an
-                            ' unfinished call is treated as an empty result and retried. The
+                            ' Wait returns after the timeout, and an unfinished call is aborted,
+                            ' treated as an empty result and retried on a new client. The
                             ' setting is in seconds, so 1.5 becomes 1500 ms.
                             task1.Wait(Convert.ToInt32(timeoutCtr * 1000))
 
@@ -127,6 +127,9 @@ Partial Public Class ObrefenEBTHostService
                                 serviceResult = task1.Result
                             Else
                                 serviceResult = String.Empty
+                                ' The unfinished call is aborted, so that a retry does not run beside it.
+                                obrefenWebServiceClient.Abort()
+                                obrefenWebServiceClient = New ObrefenMISIntrfaceService.MISInterfaceClient()
                             End If
 
                             Select Case True
@@ -198,6 +201,7 @@ Partial Public Class ObrefenEBTHostService
                             retryCtr -= 1
                         End Try
                     End While
+                    CloseHostClient(obrefenWebServiceClient)
                 Else
                     Dim monthlyFoodBenefitObj As New MonthlyFoodBenefitObject
                     With monthlyFoodBenefitObj
@@ -255,6 +259,8 @@ Partial Public Class ObrefenEBTHostService
                                 serviceResult = task1.Result
                             Else
                                 serviceResult = String.Empty
+                                ' The unfinished call is aborted, so that a retry does not run beside it.
+                                obrefenWebServiceClient.Abort()
                             End If
 
                             Select Case True
@@ -310,6 +316,7 @@ Partial Public Class ObrefenEBTHostService
                         RetryCount = WriteErrorLogs(ex, sessionId, RetryCount, "Obrefen - AdjustBenefits")
                         retryCtr -= 1
                     End Try
+                    CloseHostClient(obrefenWebServiceClient)
                 End If
 
                 ' Type 4 skips the message log. Every other connected type logs the request

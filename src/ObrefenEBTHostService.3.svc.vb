@@ -23,7 +23,7 @@ Partial Public Class ObrefenEBTHostService
 
         Try
             'check the session id for the web,non PR site and disconnected applications
-            'in the disconnected applications the session id is equal to a fixed disconnected session guid
+            'in the disconnected applications the session id is equal to the disconnected session guid of the settings
             If connectedType <> 4 Then
                 Using sessionService As New ActiveSessionService.Services.ActiveSessionService()
                     If (sessionService.IsSessionExist(sessionID) = False) Then
@@ -35,7 +35,7 @@ Partial Public Class ObrefenEBTHostService
                 End Using
             Else
                 'check with log user session this is disconnected session
-                If sessionID.Equals(New System.Guid("02565710-22F4-41E3-961B-72445852E401")) Then
+                If sessionID.Equals(My.MySettings.Default.DisconnectedSessionID) Then
                     sessionGuid = sessionID
                 Else
                     Throw New Exception("Session does not exist")
@@ -119,6 +119,9 @@ Partial Public Class ObrefenEBTHostService
                                 statusCode = createEBAFromObrefenWSTask.Result
                             Else
                                 statusCode = String.Empty
+                                'the unfinished call is aborted, so that a retry does not run beside it
+                                miClient.Abort()
+                                miClient = New ObrefenMISIntrfaceService.MISInterfaceClient()
                             End If
                             Select Case True
                                 Case (String.IsNullOrWhiteSpace(statusCode))
@@ -174,6 +177,7 @@ Partial Public Class ObrefenEBTHostService
                             retryLimit -= 1
                         End Try
                     End While
+                    CloseHostClient(miClient)
 
                 Else
                     'call the service using the web reference
@@ -220,6 +224,8 @@ Partial Public Class ObrefenEBTHostService
                                 statusCode = createEBAFromObrefenWSTask.Result
                             Else
                                 statusCode = String.Empty
+                                'the unfinished call is aborted, so that a retry does not run beside it
+                                client.Abort()
                             End If
                             Select Case True
                                 Case (String.IsNullOrWhiteSpace(statusCode))
@@ -275,6 +281,7 @@ Partial Public Class ObrefenEBTHostService
                             retryLimit -= 1
                         End Try
                     End While
+                    CloseHostClient(client)
                 End If
 
                 'save the transaction log (request and response message)

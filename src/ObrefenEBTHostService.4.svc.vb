@@ -110,7 +110,7 @@ Partial Public Class ObrefenEBTHostService
 
                         Dim res = Task.Factory.StartNew(Of ObrefenMISIntrfaceService.BenefitBalanceObject())(Function() obrefenObject.getBenefitBalance(benefitBalanceEntity.HouseholdId, benefitBalanceEntity.eWICCardNumber, benefitBalanceEntity.SearchStartDate, benefitBalanceEntity.SearchEndDate, benefitBalanceEntity.MaximumRequestedCount, obrefenSecurityAuthorization))
                         ' The timeout parameter is in seconds: 2.5 becomes 2500. On timeout
-                        ' the task is not cancelled, and its result is never read.
+                        ' the call is aborted, and its result is never read.
                         res.Wait(Convert.ToInt32(decTimeOut * 1000)) 'Time is in milli seconds
                         Dim resArr As ObrefenMISIntrfaceService.BenefitBalanceObject()
                         ' A faulted task also counts as completed, and reading Result then
@@ -128,6 +128,9 @@ Partial Public Class ObrefenEBTHostService
                             End With
                             resArr = {TimeOutResponseObject}
                             ' Retry until Retry count becomes 0 (Retry logic)
+                            ' The unfinished call is aborted, so that a retry does not run beside it.
+                            obrefenObject.Abort()
+                            obrefenObject = New ObrefenMISIntrfaceService.MISInterfaceClient
                         End If
 
                         If resArr IsNot Nothing Then
@@ -246,6 +249,7 @@ Partial Public Class ObrefenEBTHostService
                         intRetryCount -= 1
                     End Try
                 Loop
+                CloseHostClient(obrefenObject)
             Else
                 'Initialize the SecurityAuthorization Object from the Business Domain Object 
                 Dim obrefenSecurityAuthorization = New SecurityAuthorizationObject
@@ -283,6 +287,8 @@ Partial Public Class ObrefenEBTHostService
                             End With
                             resArr = {TimeOutResponseObject}
                             ' Retry until Retry count becomes 0 (Retry logic)
+                            ' The unfinished call is aborted, so that a retry does not run beside it.
+                            objService.Abort()
                         End If
 
                         If resArr IsNot Nothing Then
@@ -436,6 +442,7 @@ Partial Public Class ObrefenEBTHostService
                         intRetryCount -= 1
                     End Try
                 Loop
+                CloseHostClient(objService)
             End If
 
             'ConnectedType = 2 Stateless calls and type = 4 Reprocess calls

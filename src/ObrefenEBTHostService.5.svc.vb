@@ -91,6 +91,9 @@ Partial Public Class ObrefenEBTHostService
                             timeOut.CardStatusDate = Nothing
                             timeOut.CardStatusDateSpecified = False
                             searchResult = New ObrefenMISIntrfaceService.CardholderSearchResultObject() {timeOut}
+                            'the unfinished call is aborted, so that a retry does not run beside it
+                            misClient.Abort()
+                            misClient = New ObrefenMISIntrfaceService.MISInterfaceClient
                         End If
                         If searchResult IsNot Nothing Then
                             Dim result As List(Of ObrefenEBTHostBO.CardholderSearchResult) = New List(Of ObrefenEBTHostBO.CardholderSearchResult)
@@ -184,6 +187,7 @@ Partial Public Class ObrefenEBTHostService
                         EBTHostRetryCount -= 1
                     End Try
                 End While
+                CloseHostClient(misClient)
             Else
                 Dim soapSecurity As New SecurityAuthorizationObject
                 With soapSecurity
@@ -213,6 +217,8 @@ Partial Public Class ObrefenEBTHostService
                             timeOut.CardStatusDate = Nothing
                             timeOut.CardStatusDateSpecified = False
                             searchResult = New CardholderSearchResultObject() {timeOut}
+                            'the unfinished call is aborted, so that a retry does not run beside it
+                            missvc.Abort()
                         End If
 
                         If searchResult IsNot Nothing Then
@@ -306,6 +312,7 @@ Partial Public Class ObrefenEBTHostService
                         EBTHostRetryCount -= 1
                     End Try
                 End While
+                CloseHostClient(missvc)
             End If
             Dim ebtHostResponseCode As String = Nothing
             If response IsNot Nothing AndAlso response.result IsNot Nothing AndAlso response.result.Count > 0 Then ebtHostResponseCode = response.result(0).FunctionReturnCode
@@ -380,6 +387,7 @@ Partial Public Class ObrefenEBTHostService
             If My.MySettings.Default.UseServiceReference Then
                 Dim mis1 As New ObrefenMISIntrfaceService.MISInterfaceClient
                 response = mis1.SignOff(securityToken)
+                CloseHostClient(mis1)
             Else
                 Dim mis As New MISInterfaceService
                 mis.Url = EBTHostWebAppURL
@@ -388,6 +396,7 @@ Partial Public Class ObrefenEBTHostService
                 Catch ex As Exception
                     retCount = WriteErrorLogs(ex, sessionID, retCount, "Obrefen - SignOff")
                 End Try
+                CloseHostClient(mis)
             End If
         Catch ex As Exception
             retCount = WriteErrorLogs(ex, sessionID, retCount, "WCF Services - SignOff")
@@ -439,6 +448,8 @@ Partial Public Class ObrefenEBTHostService
                             serviceResponse = signOnTask.Result
                         Else
                             serviceResponse = Nothing
+                            'the unfinished call is aborted, so that it does not run on after the sign-on returns
+                            misClient.Abort()
                         End If
 
 
@@ -459,6 +470,7 @@ Partial Public Class ObrefenEBTHostService
                         retryCount = 0
                     End Try
                 End While
+                CloseHostClient(misClient)
             Else
                 Dim missvc As New MISInterfaceService
                 missvc.Url = URL
@@ -473,6 +485,8 @@ Partial Public Class ObrefenEBTHostService
                             serviceResponse = signOnTask.Result
                         Else
                             serviceResponse = Nothing
+                            'the unfinished call is aborted, so that it does not run on after the sign-on returns
+                            missvc.Abort()
                         End If
 
                         If String.IsNullOrWhiteSpace(serviceResponse) Then
@@ -492,6 +506,7 @@ Partial Public Class ObrefenEBTHostService
                         retryCount = 0
                     End Try
                 End While
+                CloseHostClient(missvc)
             End If
         Catch ex As Exception
             ' Write the Error Logs.

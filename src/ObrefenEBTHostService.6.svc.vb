@@ -21,7 +21,7 @@ Partial Public Class ObrefenEBTHostService
                     End If
                 End Using
             Else
-                If sessionID.Equals(New Guid("02565710-22F4-41E3-961B-72445852E401")) = False Then
+                If sessionID.Equals(My.Settings.DisconnectedSessionID) = False Then
                     Throw New Exception("Session does not exist")
                 End If
             End If
@@ -96,6 +96,9 @@ Partial Public Class ObrefenEBTHostService
                                 misResponseCode = updateCardHolderReturn.Result
                             Else
                                 misResponseCode = String.Empty
+                                'the unfinished call is aborted, so that a retry does not run beside it
+                                serviceMIS.Abort()
+                                serviceMIS = New ObrefenMISIntrfaceService.MISInterfaceClient()
                             End If
 
                             Select Case True
@@ -141,6 +144,7 @@ Partial Public Class ObrefenEBTHostService
                             interfaceTimes = interfaceTimes - 1
                         End Try
                     End While
+                    CloseHostClient(serviceMIS)
 
                 Else
                     '01. Using Test or Production Settings
@@ -179,6 +183,8 @@ Partial Public Class ObrefenEBTHostService
                                 misResponseCode = updateCardHolderReturn.Result
                             Else
                                 misResponseCode = String.Empty
+                                'the unfinished call is aborted, so that a retry does not run beside it
+                                serviceMIS.Abort()
                             End If
 
                             Select Case True
@@ -224,6 +230,7 @@ Partial Public Class ObrefenEBTHostService
                             interfaceTimes = interfaceTimes - 1
                         End Try
                     End While
+                    CloseHostClient(serviceMIS)
                 End If
 
                 'Find Interface Code and save the log

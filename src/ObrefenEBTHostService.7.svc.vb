@@ -50,7 +50,7 @@ Partial Public Class ObrefenEBTHostService
                 End Using
 
             Else
-                If Not sessionID.Equals(New Guid("02565710-22F4-41E3-961B-72445852E401")) Then
+                If Not sessionID.Equals(My.MySettings.Default.DisconnectedSessionID) Then
                     Throw New Exception("Session does not exist")
                 End If
             End If
@@ -137,6 +137,9 @@ Partial Public Class ObrefenEBTHostService
                                 responseCode = obrefenTask.Result
                             Else
                                 responseCode = String.Empty
+                                'the unfinished call is aborted, so that a retry does not run beside it
+                                obrefenObj.Abort()
+                                obrefenObj = New ObrefenMISIntrfaceService.MISInterfaceClient()
                             End If
 
                             'Parse the return code to decide what to do next
@@ -198,6 +201,7 @@ Partial Public Class ObrefenEBTHostService
                         End Try
 
                     Loop
+                    CloseHostClient(obrefenObj)
                 Else
                     Dim comm As New HouseholdObject
 
@@ -248,6 +252,8 @@ Partial Public Class ObrefenEBTHostService
                                 responseCode = obrefenTask.Result
                             Else
                                 responseCode = String.Empty
+                                'the unfinished call is aborted, so that a retry does not run beside it
+                                obrefenObj.Abort()
                             End If
 
                             'Parse the return code to decide what to do next
@@ -309,6 +315,7 @@ Partial Public Class ObrefenEBTHostService
                         End Try
 
                     Loop
+                    CloseHostClient(obrefenObj)
                 End If
 
                 If connectedType <> 4 Then
@@ -459,6 +466,9 @@ Partial Public Class ObrefenEBTHostService
                             responseCode = obrefenTask.Result
                         Else
                             responseCode = String.Empty
+                            'the unfinished call is aborted, so that a retry does not run beside it
+                            obrefenObj.Abort()
+                            obrefenObj = New ObrefenMISIntrfaceService.MISInterfaceClient()
                         End If
 
                         'Parse the return code to decide what to do next
@@ -522,6 +532,7 @@ Partial Public Class ObrefenEBTHostService
                         retries = 0
                     End Try
                 Loop
+                CloseHostClient(obrefenObj)
             Else
                 Dim security_comm As New SecurityAuthorizationObject
                 security_comm.eWICSystemID = security.eWICSystemID
@@ -547,6 +558,8 @@ Partial Public Class ObrefenEBTHostService
                             responseCode = obrefenTask.Result
                         Else
                             responseCode = String.Empty
+                            'the unfinished call is aborted, so that a retry does not run beside it
+                            obrefenObj.Abort()
                         End If
 
                         'Parse the return code to decide what to do next
@@ -609,6 +622,7 @@ Partial Public Class ObrefenEBTHostService
                         retries -= 1
                     End Try
                 Loop
+                CloseHostClient(obrefenObj)
             End If
 
 

@@ -168,10 +168,10 @@ Partial Public Class ObrefenEBTHostService
 
         Try
 
-            ' Only the fixed disconnected session, which the reprocess (type 4) calls below require,
-            ' is accepted. Any other ID raises an exception, which the Catch below turns into a
+            ' Only the disconnected session of the settings, which the reprocess (type 4) calls below
+            ' require, is accepted. Any other ID raises an exception, which the Catch below turns into a
             ' service fault.
-            If Not sessionId.Equals(New Guid("02565710-22F4-41E3-961B-72445852E401")) Then
+            If Not sessionId.Equals(My.Settings.DisconnectedSessionID) Then
                 Throw New Exception("Session does not exist")
             End If
             Dim msgLogDataset As New TALMEBEX.Services.ObrefenEBTHost.Datasets.MessageLogDataset
@@ -240,9 +240,9 @@ Partial Public Class ObrefenEBTHostService
 
         Try
 
-            ' Only the fixed disconnected session, which the reprocess (type 4) calls below require,
-            ' is accepted. Any other ID is returned to the caller as a service fault.
-            If Not sessionId.Equals(New Guid("02565710-22F4-41E3-961B-72445852E401")) Then
+            ' Only the disconnected session of the settings, which the reprocess (type 4) calls below
+            ' require, is accepted. Any other ID is returned to the caller as a service fault.
+            If Not sessionId.Equals(My.Settings.DisconnectedSessionID) Then
                 Throw New Exception("Session does not exist")
             End If
 

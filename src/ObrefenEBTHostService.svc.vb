@@ -186,6 +186,18 @@ Partial Public Class ObrefenEBTHostService
         Return timeOut
     End Function
 
+    ''' <summary>
+    ''' Releases a host client once its calls are done: the WCF client's channel is closed, or
+    ''' aborted when it can't close cleanly, and the ASMX proxy is disposed.
+    ''' </summary>
+    Private Shared Sub CloseHostClient(ByVal client As IDisposable)
+        Try
+            client.Dispose()
+        Catch ex As Exception
+            DirectCast(client, ICommunicationObject).Abort()
+        End Try
+    End Sub
+
 
 #End Region
 
@@ -222,7 +234,7 @@ Partial Public Class ObrefenEBTHostService
                     End If
                 End Using
             Else
-                If Not sessionID.Equals(New Guid("02565710-22F4-41E3-961B-72445852E401")) Then
+                If Not sessionID.Equals(My.Settings.DisconnectedSessionID) Then
                     Throw New Exception("Session does not exist")
                 End If
             End If
@@ -310,6 +322,9 @@ Partial Public Class ObrefenEBTHostService
                                 ebtHostReturnCode = misTask.Result
                             Else
                                 ebtHostReturnCode = String.Empty
+                                'the unfinished call is aborted, so that a retry does not run beside it
+                                client.Abort()
+                                client = New ObrefenMISIntrfaceService.MISInterfaceClient()
                             End If
 
                             Select Case True
@@ -391,6 +406,7 @@ Partial Public Class ObrefenEBTHostService
 
                         End Try
                     End While
+                    CloseHostClient(client)
 
                 Else
                     Dim ws As MISInterfaceService
@@ -434,6 +450,8 @@ Partial Public Class ObrefenEBTHostService
                                 ebtHostReturnCode = misTask.Result
                             Else
                                 ebtHostReturnCode = String.Empty
+                                'the unfinished call is aborted, so that a retry does not run beside it
+                                ws.Abort()
                             End If
 
                             Select Case True
@@ -515,6 +533,7 @@ Partial Public Class ObrefenEBTHostService
 
                         End Try
                     End While
+                    CloseHostClient(ws)
                 End If
 
                 If connectedType <> 4 Then
@@ -604,7 +623,7 @@ Partial Public Class ObrefenEBTHostService
                     End If
                 End Using
             Else
-                If Not sessionID.Equals(New Guid("02565710-22F4-41E3-961B-72445852E401")) Then
+                If Not sessionID.Equals(My.Settings.DisconnectedSessionID) Then
                     Throw New Exception("Session does not exist")
                 End If
             End If
@@ -653,14 +672,17 @@ Partial Public Class ObrefenEBTHostService
                     End If
                 End Using
             Else
-                If Not sessionID.Equals(New Guid("02565710-22F4-41E3-961B-72445852E401")) Then
+                If Not sessionID.Equals(My.Settings.DisconnectedSessionID) Then
                     Throw New Exception("Session does not exist")
                 End If
             End If
             'End of code for validating session Id
 
             For Each monthlyFoodBenefit As MonthlyFoodBenefit In monthlyFoodBenefits
-                returnValue = AdjustBenefit(sessionID, connectedType, version, incfID, monthlyFoodBenefit, security)
+                Dim benefitValue As EBTHostResponse(Of String) = AdjustBenefit(sessionID, connectedType, version, incfID, monthlyFoodBenefit, security)
+                'the first failed benefit's result is kept, so a later success does not hide it
+                If returnValue.result Is Nothing OrElse returnValue.result.Equals("0000") OrElse returnValue.result.Equals("0018") Then returnValue.result = benefitValue.result
+                returnValue.SecurityToken = benefitValue.SecurityToken
             Next
 
             'Code below returns back the return value to GridView Page

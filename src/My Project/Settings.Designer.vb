@@ -38,6 +38,19 @@ Namespace My
                 Return CType(Me("UseServiceReference"), Boolean)
             End Get
         End Property
+
+        ''' <summary>
+        ''' The session that the disconnected applications and the resend send with reprocess
+        ''' (connectedType 4) calls in place of a user's session.
+        ''' </summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("02565710-22f4-41e3-961b-72445852e401")> _
+        Public ReadOnly Property DisconnectedSessionID() As Global.System.Guid
+            Get
+                Return CType(Me("DisconnectedSessionID"), Global.System.Guid)
+            End Get
+        End Property
     End Class
 End Namespace
 

@@ -47,6 +47,57 @@ Public Class HostFixture
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Makes the calls with a one-second timeout while a silent host, which takes each request
+    ''' and never answers, stands in for the EBT host; returns "N made, at most P open, M left
+    ''' open": how many connections the calls made to it, the most open at once (counted a moment
+    ''' after each one is made) and how many the calls left open.
+    ''' </summary>
+    Public Function ConnectionsToASilentHost(ByVal calls As Action) As String
+        Dim made As Integer = 0, open As Integer = 0, most As Integer = 0
+        Dim silent As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 58632)
+        Execute("UPDATE systemparameter SET timeoutseconds = 1")
+        WhileHostDown(Sub()
+            silent.Start()
+            Dim accepting As New Threading.Thread(
+                Sub()
+                    Try
+                        Do
+                            Dim connection As Net.Sockets.Socket = silent.AcceptSocket()
+                            Threading.Interlocked.Increment(made)
+                            Threading.Interlocked.Increment(open)
+                            Threading.ThreadPool.QueueUserWorkItem(
+                                Sub()
+                                    Threading.Thread.Sleep(300)
+                                    most = Math.Max(most, open)
+                                End Sub)
+                            Threading.ThreadPool.QueueUserWorkItem(
+                                Sub()
+                                    Try
+                                        Dim buffer(4095) As Byte
+                                        Do While connection.Receive(buffer) > 0
+                                        Loop
+                                    Catch ex As Net.Sockets.SocketException ' reset by the caller
+                                    End Try
+                                    connection.Close()
+                                    Threading.Interlocked.Decrement(open)
+                                End Sub)
+                        Loop
+                    Catch ex As Net.Sockets.SocketException ' the listener stopped
+                    End Try
+                End Sub) With {.IsBackground = True}
+            accepting.Start()
+            Try
+                calls()
+                Threading.Thread.Sleep(800)
+            Finally
+                silent.Stop()
+                Execute("UPDATE systemparameter SET timeoutseconds = 10")
+            End Try
+        End Sub)
+        Return made & " made, at most " & most & " open, " & open & " left open"
+    End Function
+
     Public Shared Function Execute(ByVal sql As String, ByVal ParamArray values() As Object) As Object
         Using connection As New NpgsqlConnection(ConfigurationManager.ConnectionStrings("TALMEBEX").ConnectionString)
             connection.Open()

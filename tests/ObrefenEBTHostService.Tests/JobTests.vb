@@ -72,6 +72,8 @@ Partial Public Class ServiceTests
             Else
                 Assert.Equal({"01-01 01/001=5", "02-01 02/001=4", "03-01 03/001=5"}, lines)
             End If
+            Assert.Equal("0008", service.AdjustBenefits(HostFixture.Session, 1, "1", Guid.NewGuid(), New List(Of MonthlyFoodBenefit) From {
+                NewBenefit(id, NewId(), 5, #1/1/2028#, "01", 1), NewBenefit(id, card, 6, #1/1/2028#, "01", 1)}, Security("2000")).result)
         End Sub)
     End Sub
 

@@ -56,6 +56,22 @@ Partial Public Class ServiceTests
     End Sub
 
     <Theory, InlineData(True), InlineData(False)>
+    Public Sub CreateEBA_HostSlowerThanTheTimeout_EitherClient_AbortsEachUnfinishedCallBeforeTheRetry(ByVal serviceReference As Boolean)
+        HostFixture.WithClient(serviceReference, Sub()
+            Dim incf As Guid = Guid.NewGuid()
+            Dim response As EBTHostResponse(Of String) = Nothing
+
+            Dim connections As String = fixture.ConnectionsToASilentHost(Sub()
+                response = service.CreateEBA(HostFixture.Session, 1, "1", incf, NewHousehold(NewId(), "Ann"), Security("1000"))
+            End Sub)
+
+            Assert.Equal("", response.result)
+            Assert.Equal("2 made, at most 1 open, 0 left open", connections)
+            Assert.Equal("T", HostFixture.Execute("SELECT trim(r.dispositioncd) FROM ebtmessagelogresponse r JOIN ebtmessagelog l ON l.id = r.ebtml_id WHERE l.incf_id = @p0", incf))
+        End Sub)
+    End Sub
+
+    <Theory, InlineData(True), InlineData(False)>
     Public Sub SignOnAndCreateEBA_EitherClient_UseTheStubsTokenAndSignOnAgainForOneItDidNotIssue(ByVal serviceReference As Boolean)
         HostFixture.WithClient(serviceReference, Sub()
             Dim token As String = service.SignOn(HostFixture.Session, 1, "", "").result
@@ -103,6 +119,31 @@ Partial Public Class ServiceTests
         Assert.Equal("0000", reprocessed.result)
         Assert.True(fixture.Stub.Households.ContainsKey(id))
         Assert.Equal(0L, HostFixture.Execute("SELECT count(*) FROM ebtmessagelog WHERE incf_id = @p0", incf))
+    End Sub
+
+    <Fact>
+    Public Sub ReprocessAndResend_TakeTheDisconnectedSessionOfTheSettings()
+        Dim id As String = NewId(), card As String = NewId(), configured As Guid = Guid.NewGuid()
+        CreateHouseholdWithCard(service, id, card)
+        Dim calls As New List(Of Func(Of Guid, Object)) From {
+            Function(s) service.CreateEBA(s, 4, "1", Guid.NewGuid(), NewHousehold(id, "Ann"), Security("1000")),
+            Function(s) service.UpdateEBA(s, 4, "1", Guid.NewGuid(), NewHousehold(id, "Ann"), Security("1100")),
+            Function(s) service.AddCardHolder(s, 4, "1", Guid.NewGuid(), id, card, "P", NewPerson("Ann"), Security("1300")),
+            Function(s) service.UpdateCardHolder(s, 4, "1", Guid.NewGuid(), id, card, "L", "02", #2/1/2027#, "", "P", NewPerson("Ann"), Security("1400")),
+            Function(s) service.AdjustBenefits(s, 4, "1", Guid.NewGuid(), NewBenefit(id, card, 9, #1/1/2027#, "01", 2), Security("2000")),
+            Function(s) service.AdjustBenefits(s, 4, "1", Guid.NewGuid(), New List(Of MonthlyFoodBenefit) From {NewBenefit(id, card, 9, #1/1/2027#, "01", 2)}, Security("2000")),
+            Function(s) service.ResendMessages(s),
+            Function(s) service.ResendMessages(s, Guid.NewGuid())}
+
+        TALMEBEX.ObrefenEBTHost.Services.My.MySettings.Default("DisconnectedSessionID") = configured
+        Try
+            For Each reprocess In calls
+                Assert.Throws(Of FaultException(Of TALMEBEXServiceException))(Function() reprocess(HostFixture.DisconnectedSession))
+                Assert.NotNull(reprocess(configured))
+            Next
+        Finally
+            TALMEBEX.ObrefenEBTHost.Services.My.MySettings.Default("DisconnectedSessionID") = HostFixture.DisconnectedSession
+        End Try
     End Sub
 
     <Fact>
