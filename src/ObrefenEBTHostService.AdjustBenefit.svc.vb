@@ -23,7 +23,7 @@ Partial Public Class ObrefenEBTHostService
     ''' <returns>EBTHostResponse, Contains success or failure code.</returns>
     Private Function AdjustBenefit(sessionId As Guid, connectedType As Byte, version As String, incfID As Guid, monthlyFoodBenefit As MonthlyFoodBenefit, security As SecurityAuthorization) As EBTHostResponse(Of [String])
 
-        Dim RetryCount As Integer = 0
+        Dim errorId As Integer = 0
         Dim response As New EBTHostResponse(Of [String])()
 
         Try
@@ -56,7 +56,7 @@ Partial Public Class ObrefenEBTHostService
                 ' The stored retry count is raised by one below, so it counts retries after
                 ' the first attempt: a value of 2 gives 3 calls in total.
                 Dim retryCtr As Integer = DirectCast(objDT.Rows(0)(2), Integer)
-                Dim timeoutCtr As Decimal = DirectCast(objDT.Rows(0)(3), Decimal)
+                Dim timeoutSeconds As Decimal = DirectCast(objDT.Rows(0)(3), Decimal)
                 Dim url As String = DirectCast(objDT.Rows(0)(4), String)
                 Dim serviceResult As String
                 Dim txnStatus As String = String.Empty
@@ -95,8 +95,8 @@ Partial Public Class ObrefenEBTHostService
                         End If
                     End With
 
-                    Dim SecurityAuthorization As New ObrefenMISIntrfaceService.SecurityAuthorizationObject
-                    With SecurityAuthorization
+                    Dim securityObject As New ObrefenMISIntrfaceService.SecurityAuthorizationObject
+                    With securityObject
                         .eWICSystemID = security.eWICSystemID
                         .MessageType = security.MessageType
                         .MessageVersion = security.MessageVersion
@@ -115,16 +115,16 @@ Partial Public Class ObrefenEBTHostService
                         ' Each failed attempt is caught inside the loop, so an exception costs
                         ' one attempt and the loop goes on while attempts remain.
                         Try
-                            Dim task1 As Threading.Tasks.Task(Of String) = Threading.Tasks.Task.Factory.StartNew(Function() obrefenWebServiceClient.AdjustBenefits(monthlyFoodBenefitObj, SecurityAuthorization))
+                            Dim adjustTask As Threading.Tasks.Task(Of String) = Threading.Tasks.Task.Factory.StartNew(Function() obrefenWebServiceClient.AdjustBenefits(monthlyFoodBenefitObj, securityObject))
                             ' Wait returns after the timeout, and an unfinished call is aborted,
                             ' treated as an empty result and retried on a new client. The
                             ' setting is in seconds, so 1.5 becomes 1500 ms.
-                            task1.Wait(Convert.ToInt32(timeoutCtr * 1000))
+                            adjustTask.Wait(Convert.ToInt32(timeoutSeconds * 1000))
 
-                            If (task1.IsCompleted) Then
+                            If (adjustTask.IsCompleted) Then
                                 ' Result rethrows a fault from the host call as an
                                 ' AggregateException, which is handled below.
-                                serviceResult = task1.Result
+                                serviceResult = adjustTask.Result
                             Else
                                 serviceResult = String.Empty
                                 ' The unfinished call is aborted, so that a retry does not run beside it.
@@ -170,7 +170,7 @@ Partial Public Class ObrefenEBTHostService
                                         ' the new token and the caller's security object
                                         ' carries it too. If sign-on returns empty, the old
                                         ' token stays and the attempt is still spent.
-                                        SecurityAuthorization.SecurityToken = serviceResult
+                                        securityObject.SecurityToken = serviceResult
                                         security.SecurityToken = serviceResult
                                     End If
                                     retryCtr -= 1
@@ -188,16 +188,15 @@ Partial Public Class ObrefenEBTHostService
                             response.SecurityToken = security.SecurityToken
                             response.result = "9999"
                             txnStatus = "A".PadRight(4)
-                            HandleAggregateExceptions(e, sessionId, "Obrefen - AdjustBenefits", RetryCount)
+                            HandleAggregateExceptions(e, sessionId, "Obrefen - AdjustBenefits", errorId)
                             retryCtr -= 1
                         Catch ex As Exception
                             response.SecurityToken = security.SecurityToken
                             response.result = "9999"
                             txnStatus = "A".PadRight(4)
-                            ' WriteErrorLogs returns the updated RetryCount, which is carried
-                            ' into later calls. RetryCount is separate from retryCtr, which
-                            ' bounds the host attempts.
-                            RetryCount = WriteErrorLogs(ex, sessionId, RetryCount, "Obrefen - AdjustBenefits")
+                            ' WriteErrorLogs returns the error id, which is carried into
+                            ' later calls.
+                            errorId = WriteErrorLogs(ex, sessionId, errorId, "Obrefen - AdjustBenefits")
                             retryCtr -= 1
                         End Try
                     End While
@@ -228,8 +227,8 @@ Partial Public Class ObrefenEBTHostService
                         End If
                     End With
 
-                    Dim SecurityAuthorization As New SecurityAuthorizationObject
-                    With SecurityAuthorization
+                    Dim securityObject As New SecurityAuthorizationObject
+                    With securityObject
                         .eWICSystemID = security.eWICSystemID
                         .MessageType = security.MessageType
                         .MessageVersion = security.MessageVersion
@@ -252,11 +251,11 @@ Partial Public Class ObrefenEBTHostService
                         ' so any exception ends all attempts. The decrement in the handlers
                         ' does not lead to another try.
                         While (retryCtr > 0)
-                            Dim task1 As Threading.Tasks.Task(Of String) = Threading.Tasks.Task.Factory.StartNew(Function() obrefenWebServiceClient.AdjustBenefits(monthlyFoodBenefitObj, SecurityAuthorization))
-                            task1.Wait(Convert.ToInt32(timeoutCtr * 1000))
+                            Dim adjustTask As Threading.Tasks.Task(Of String) = Threading.Tasks.Task.Factory.StartNew(Function() obrefenWebServiceClient.AdjustBenefits(monthlyFoodBenefitObj, securityObject))
+                            adjustTask.Wait(Convert.ToInt32(timeoutSeconds * 1000))
 
-                            If (task1.IsCompleted) Then
-                                serviceResult = task1.Result
+                            If (adjustTask.IsCompleted) Then
+                                serviceResult = adjustTask.Result
                             Else
                                 serviceResult = String.Empty
                                 ' The unfinished call is aborted, so that a retry does not run beside it.
@@ -289,7 +288,7 @@ Partial Public Class ObrefenEBTHostService
 
                                     '---Set the old value of TOKEN ID with the new one (if sign on call succeeds)---'
                                     If Not String.IsNullOrWhiteSpace(serviceResult) Then
-                                        SecurityAuthorization.SecurityToken = serviceResult
+                                        securityObject.SecurityToken = serviceResult
                                         security.SecurityToken = serviceResult
                                     End If
                                     retryCtr -= 1
@@ -307,13 +306,13 @@ Partial Public Class ObrefenEBTHostService
                         response.SecurityToken = security.SecurityToken
                         response.result = "9999"
                         txnStatus = "A".PadRight(4)
-                        HandleAggregateExceptions(e, sessionId, "Obrefen - AdjustBenefits", RetryCount)
+                        HandleAggregateExceptions(e, sessionId, "Obrefen - AdjustBenefits", errorId)
                         retryCtr -= 1
                     Catch ex As Exception
                         response.SecurityToken = security.SecurityToken
                         response.result = "9999"
                         txnStatus = "A".PadRight(4)
-                        RetryCount = WriteErrorLogs(ex, sessionId, RetryCount, "Obrefen - AdjustBenefits")
+                        errorId = WriteErrorLogs(ex, sessionId, errorId, "Obrefen - AdjustBenefits")
                         retryCtr -= 1
                     End Try
                     CloseHostClient(obrefenWebServiceClient)

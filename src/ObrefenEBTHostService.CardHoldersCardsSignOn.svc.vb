@@ -31,12 +31,12 @@ Partial Public Class ObrefenEBTHostService
                                           ByVal cardholderTypeCode As String, _
                                           ByVal maximumRequestedCount As Short, ByVal security As SecurityAuthorization) As EBTHostResponse(Of List(Of TALMEBEX.Services.ObrefenEBTHost.BusinessObjects.CardholderSearchResult)) Implements IObrefenEBTHostService.GetCardHoldersCards
         Dim response As New EBTHostResponse(Of List(Of TALMEBEX.Services.ObrefenEBTHost.BusinessObjects.CardholderSearchResult))
-        Dim retryCount As Integer = 0
-        Dim sessionExist As Boolean = False
+        Dim errorId As Integer = 0
+        Dim sessionInvalid As Boolean = False
         Try
             Using sessionSvc As ActiveSessionService.Services.ActiveSessionService = New ActiveSessionService.Services.ActiveSessionService
                 If Not sessionSvc.IsSessionExist(sessionID) Then
-                    sessionExist = True
+                    sessionInvalid = True
                     Throw New Exception("Session does not exist")
                 End If
             End Using
@@ -173,7 +173,7 @@ Partial Public Class ObrefenEBTHostService
                         failedList.Add(failed)
                         response.result = failedList
                         status = "A".PadRight(4)
-                        HandleAggregateExceptions(ex, sessionID, "Obrefen - GetCardHoldersCards", retryCount)
+                        HandleAggregateExceptions(ex, sessionID, "Obrefen - GetCardHoldersCards", errorId)
                         EBTHostRetryCount -= 1
                     Catch ex As Exception
                         response.SecurityToken = security.SecurityToken
@@ -183,7 +183,7 @@ Partial Public Class ObrefenEBTHostService
                         failedList.Add(failed)
                         response.result = failedList
                         status = "A".PadRight(4)
-                        retryCount = WriteErrorLogs(ex, sessionID, retryCount, "Obrefen - GetCardHoldersCards")
+                        errorId = WriteErrorLogs(ex, sessionID, errorId, "Obrefen - GetCardHoldersCards")
                         EBTHostRetryCount -= 1
                     End Try
                 End While
@@ -298,7 +298,7 @@ Partial Public Class ObrefenEBTHostService
                         failedList.Add(failed)
                         response.result = failedList
                         status = "A".PadRight(4)
-                        HandleAggregateExceptions(ex, sessionID, "Obrefen - GetCardHolderCards", retryCount)
+                        HandleAggregateExceptions(ex, sessionID, "Obrefen - GetCardHolderCards", errorId)
                         EBTHostRetryCount -= 1
                     Catch ex As Exception
                         response.SecurityToken = security.SecurityToken
@@ -308,7 +308,7 @@ Partial Public Class ObrefenEBTHostService
                         failedList.Add(failed)
                         response.result = failedList
                         status = "A".PadRight(4)
-                        retryCount = WriteErrorLogs(ex, sessionID, retryCount, "Obrefen - GetCardHolderCards")
+                        errorId = WriteErrorLogs(ex, sessionID, errorId, "Obrefen - GetCardHolderCards")
                         EBTHostRetryCount -= 1
                     End Try
                 End While
@@ -322,18 +322,18 @@ Partial Public Class ObrefenEBTHostService
             End If
 
 
-        Catch EX As EBTMessageLogException
+        Catch ex As EBTMessageLogException
             Dim tempLog As New TALMEBEX.ErrorLoggingServices.Services.ErrorLoggingService
-            If Not sessionExist Then retryCount = WriteErrorLogs(EX, sessionID, retryCount, "WCF Services - GetCardHoldersCards")
+            If Not sessionInvalid Then errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - GetCardHoldersCards")
             ' Signal back to the client 
             If response.result.Count > 0 Then
                 response.result(0).FunctionReturnCode = "-" + response.result(0).FunctionReturnCode
             End If
         Catch ex As Exception
             ''' Write the Error Logs.
-            If Not sessionExist Then retryCount = WriteErrorLogs(ex, sessionID, retryCount, "WCF Services - GetCardHoldersCards")
-            Dim ex2 As New TALMEBEXServiceException(retryCount, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
-            Throw New FaultException(Of TALMEBEXServiceException)(ex2, New FaultReason(ex2.Message), New FaultCode("Service"))
+            If Not sessionInvalid Then errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - GetCardHoldersCards")
+            Dim fault As New TALMEBEXServiceException(errorId, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
+            Throw New FaultException(Of TALMEBEXServiceException)(fault, New FaultReason(fault.Message), New FaultCode("Service"))
         End Try
         Return response
     End Function
@@ -367,7 +367,7 @@ Partial Public Class ObrefenEBTHostService
 #Region "EBT Host Sign Off"
     Function SignOff(ByVal sessionID As Guid, ByVal securityToken As String) As Boolean Implements IObrefenEBTHostService.SignOff
         Dim response As Boolean = True
-        Dim retCount As Integer = 0
+        Dim errorId As Integer = 0
         Try
 
             Using sessionSvc As ActiveSessionService.Services.ActiveSessionService = New ActiveSessionService.Services.ActiveSessionService
@@ -385,23 +385,23 @@ Partial Public Class ObrefenEBTHostService
             Dim SignOffSuccessful As Boolean = False
 
             If My.MySettings.Default.UseServiceReference Then
-                Dim mis1 As New ObrefenMISIntrfaceService.MISInterfaceClient
-                response = mis1.SignOff(securityToken)
-                CloseHostClient(mis1)
+                Dim misClient As New ObrefenMISIntrfaceService.MISInterfaceClient
+                response = misClient.SignOff(securityToken)
+                CloseHostClient(misClient)
             Else
-                Dim mis As New MISInterfaceService
-                mis.Url = EBTHostWebAppURL
+                Dim missvc As New MISInterfaceService
+                missvc.Url = EBTHostWebAppURL
                 Try
-                    mis.SignOff(securityToken, response, SignOffSuccessful)
+                    missvc.SignOff(securityToken, response, SignOffSuccessful)
                 Catch ex As Exception
-                    retCount = WriteErrorLogs(ex, sessionID, retCount, "Obrefen - SignOff")
+                    errorId = WriteErrorLogs(ex, sessionID, errorId, "Obrefen - SignOff")
                 End Try
-                CloseHostClient(mis)
+                CloseHostClient(missvc)
             End If
         Catch ex As Exception
-            retCount = WriteErrorLogs(ex, sessionID, retCount, "WCF Services - SignOff")
-            Dim ex2 As New TALMEBEXServiceException(retCount, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
-            Throw New FaultException(Of TALMEBEXServiceException)(ex2, New FaultReason(ex2.Message), New FaultCode("Service"))
+            errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - SignOff")
+            Dim fault As New TALMEBEXServiceException(errorId, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
+            Throw New FaultException(Of TALMEBEXServiceException)(fault, New FaultReason(fault.Message), New FaultCode("Service"))
         End Try
         Return response
     End Function
@@ -410,12 +410,12 @@ Partial Public Class ObrefenEBTHostService
 #Region "EBT Host SignOn"
     Function SignOn(ByVal sessionID As System.Guid, ByVal connectedType As Byte, ByVal userID As String, ByVal password As String) As EBTHostResponse(Of String) Implements IObrefenEBTHostService.SignOn
         Dim responsePackage As New EBTHostResponse(Of String)
-        Dim retCount As Integer = 0
-        Dim sessionExist As Boolean = False
+        Dim errorId As Integer = 0
+        Dim sessionInvalid As Boolean = False
         Try
             Using sessionSvc As ActiveSessionService.Services.ActiveSessionService = New ActiveSessionService.Services.ActiveSessionService
                 If Not sessionSvc.IsSessionExist(sessionID) Then
-                    sessionExist = True
+                    sessionInvalid = True
                     Throw New Exception("Session does not exist")
                 End If
             End Using
@@ -428,7 +428,7 @@ Partial Public Class ObrefenEBTHostService
                 password = DirectCast(dt.Rows(0)(1), String)
             End If
             Dim retryCount As Integer = DirectCast(dt.Rows(0)(2), Integer)
-            Dim timeoutCount As Decimal = DirectCast(dt.Rows(0)(3), Decimal)
+            Dim timeoutSeconds As Decimal = DirectCast(dt.Rows(0)(3), Decimal)
             Dim URL As String = DirectCast(dt.Rows(0)(4), String)
             Dim status As String = String.Empty
             retryCount += 1
@@ -443,7 +443,7 @@ Partial Public Class ObrefenEBTHostService
                                         Return misClient.SignOn(userID, password)
                                     End Function
                         Dim signOnTask = Task.Factory.StartNew(call1)
-                        signOnTask.Wait(Convert.ToInt32(timeoutCount * 1000))
+                        signOnTask.Wait(Convert.ToInt32(timeoutSeconds * 1000))
                         If signOnTask.IsCompleted Then
                             serviceResponse = signOnTask.Result
                         Else
@@ -463,10 +463,10 @@ Partial Public Class ObrefenEBTHostService
                             retryCount = 0
                         End If
                     Catch ex As AggregateException
-                        Dim raiseException As Boolean = HandleAggregateExceptions(ex, sessionID, "Obrefen - SignOn", retCount)
-                        If raiseException Then retryCount -= 1 Else retryCount = 0
+                        Dim timedOut As Boolean = HandleAggregateExceptions(ex, sessionID, "Obrefen - SignOn", errorId)
+                        If timedOut Then retryCount -= 1 Else retryCount = 0
                     Catch ex As Exception
-                        retCount = WriteErrorLogs(ex, sessionID, retCount, "Obrefen - SignOn")
+                        errorId = WriteErrorLogs(ex, sessionID, errorId, "Obrefen - SignOn")
                         retryCount = 0
                     End Try
                 End While
@@ -480,7 +480,7 @@ Partial Public Class ObrefenEBTHostService
                                         Return missvc.SignOn(userID, password)
                                     End Function
                         Dim signOnTask = Task.Factory.StartNew(call1)
-                        signOnTask.Wait(Convert.ToInt32(timeoutCount * 1000))
+                        signOnTask.Wait(Convert.ToInt32(timeoutSeconds * 1000))
                         If signOnTask.IsCompleted Then
                             serviceResponse = signOnTask.Result
                         Else
@@ -499,10 +499,10 @@ Partial Public Class ObrefenEBTHostService
                             retryCount = 0
                         End If
                     Catch ex As AggregateException
-                        Dim raiseException As Boolean = HandleAggregateExceptions(ex, sessionID, "Obrefen - SignOn", retCount)
-                        If raiseException Then retryCount -= 1 Else retryCount = 0
+                        Dim timedOut As Boolean = HandleAggregateExceptions(ex, sessionID, "Obrefen - SignOn", errorId)
+                        If timedOut Then retryCount -= 1 Else retryCount = 0
                     Catch ex As Exception
-                        retCount = WriteErrorLogs(ex, sessionID, retCount, "Obrefen - SignOn")
+                        errorId = WriteErrorLogs(ex, sessionID, errorId, "Obrefen - SignOn")
                         retryCount = 0
                     End Try
                 End While
@@ -510,9 +510,9 @@ Partial Public Class ObrefenEBTHostService
             End If
         Catch ex As Exception
             ' Write the Error Logs.
-            If Not sessionExist Then retCount = WriteErrorLogs(ex, sessionID, retCount, "WCF Services - SignOn")
-            Dim ex2 As New TALMEBEXServiceException(retCount, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
-            Throw New FaultException(Of TALMEBEXServiceException)(ex2, New FaultReason(ex2.Message), New FaultCode("Service"))
+            If Not sessionInvalid Then errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - SignOn")
+            Dim fault As New TALMEBEXServiceException(errorId, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
+            Throw New FaultException(Of TALMEBEXServiceException)(fault, New FaultReason(fault.Message), New FaultCode("Service"))
         End Try
 
         Return responsePackage

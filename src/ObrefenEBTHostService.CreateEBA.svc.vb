@@ -16,10 +16,10 @@ Partial Public Class ObrefenEBTHostService
         Dim returnObj As New TALMEBEX.Services.ObrefenEBTHost.BusinessObjects.EBTHostResponse(Of String)
         Dim sessionGuid As System.Guid
         Dim returnError As Integer = 0
-        Dim isSessionExist As Boolean = False 'flag to check session
+        Dim isSessionInvalid As Boolean = False 'flag to check session
 
         Dim ebaEntity As TALMEBEX.Services.ObrefenEBTHost.BusinessObjects.EBAEntity
-        Dim ebaDiffgramEntity As Byte()
+        Dim ebaDiffgram As Byte()
 
         Try
             'check the session id for the web,non PR site and disconnected applications
@@ -27,7 +27,7 @@ Partial Public Class ObrefenEBTHostService
             If connectedType <> 4 Then
                 Using sessionService As New ActiveSessionService.Services.ActiveSessionService()
                     If (sessionService.IsSessionExist(sessionID) = False) Then
-                        isSessionExist = True
+                        isSessionInvalid = True
                         Throw New Exception("Session does not exist")
                     Else
                         sessionGuid = sessionID
@@ -50,13 +50,13 @@ Partial Public Class ObrefenEBTHostService
             ebaEntity.Household = household
             ebaEntity.Security = security
 
-            'ebaDiffgramEntity variable is used to hold the diffgram to insert into disconnected diffgram table
-            ebaDiffgramEntity = Nothing
+            'ebaDiffgram variable is used to hold the diffgram to insert into disconnected diffgram table
+            ebaDiffgram = Nothing
 
             If connectedType = 2 Then
                 '' Compress the EBT Entity data in to byte array
-                Using gzipedString As New Microsoft.ServiceModel.Samples.GZipCompression(Of TALMEBEX.Services.ObrefenEBTHost.BusinessObjects.EBAEntity)
-                    ebaDiffgramEntity = gzipedString.Compress(ebaEntity)
+                Using gZip As New Microsoft.ServiceModel.Samples.GZipCompression(Of TALMEBEX.Services.ObrefenEBTHost.BusinessObjects.EBAEntity)
+                    ebaDiffgram = gZip.Compress(ebaEntity)
                 End Using
             End If
 
@@ -305,7 +305,7 @@ Partial Public Class ObrefenEBTHostService
                     laptopDiffgramEntity.ID = Guid.NewGuid()
                     laptopDiffgramEntity.DatasetNm = "CreateEBA"
                     laptopDiffgramEntity.DatasetVersion = version
-                    laptopDiffgramEntity.Diffgram = ebaDiffgramEntity
+                    laptopDiffgramEntity.Diffgram = ebaDiffgram
                     laptopDiffgramEntity.InsertDt = Date.UtcNow
                     laptopDiffgramEntity.UpdateDt = Date.UtcNow
                     'set record status as new
@@ -320,7 +320,7 @@ Partial Public Class ObrefenEBTHostService
             Dim logService As New ErrorLoggingServices.Services.ErrorLoggingService()
 
             'write the error message and exception to error log table
-            If Not isSessionExist Then
+            If Not isSessionInvalid Then
                 returnError = WriteErrorLogs(ex, sessionID, returnError, "WCF Services - CreateEBA")
             End If
 
@@ -330,7 +330,7 @@ Partial Public Class ObrefenEBTHostService
         Catch ex As Exception
             'write the error message and exception to error log table
 
-            If Not isSessionExist Then
+            If Not isSessionInvalid Then
                 returnError = WriteErrorLogs(ex, sessionID, returnError, "WCF Services - CreateEBA")
             End If
 

@@ -231,8 +231,8 @@ Partial Public Class ObrefenEBTHostService
 
     Public Function ResendMessages(ByVal sessionId As System.Guid) As Long Implements IObrefenEBTHostService.ResendMessages
         Dim retVal As Long = 0
-        Dim messagesTruesend As Integer = 0
-        Dim benefitsSent As Integer = 0
+        Dim messagesToResend As Integer = 0
+        Dim messagesSucceeded As Integer = 0
         Dim errorId As Integer = 0
 
         Dim loopEnd As Boolean
@@ -254,23 +254,23 @@ Partial Public Class ObrefenEBTHostService
 
 
             ' Each distinct family ID forms one group, and each group is resent separately.
-            Dim groupedLogs = From log In msgLogEntity.EBTMessageLogList
+            Dim familyIds = From log In msgLogEntity.EBTMessageLogList
                               Select log.Incf_ID Distinct
-            If groupedLogs IsNot Nothing AndAlso groupedLogs.Count > 0 Then
-                For Each grLogs In groupedLogs
+            If familyIds IsNot Nothing AndAlso familyIds.Count > 0 Then
+                For Each familyId In familyIds
 
                     ' Messages are sent oldest first within each family, so a create goes before
                     ' the updates that depend on it.
                     Dim sortedlogs = From log In msgLogEntity.EBTMessageLogList
-                                    Where log.Incf_ID = grLogs
+                                    Where log.Incf_ID = familyId
                                     Order By log.EBTMessageDt
-                                    Select Id = log
+                                    Select log
                     If sortedlogs IsNot Nothing AndAlso sortedlogs.Count > 0 Then
 #Region "If etms lookup messages are found in the messageLog table"
                         ' The whole family's message count is added before sending. A group cut
                         ' short by a blank response, or holding unknown types, still counts every
                         ' row as attempted.
-                        messagesTruesend += sortedlogs.Count
+                        messagesToResend += sortedlogs.Count
                         For Each log In sortedlogs
                             Dim messageContents As String = log.EBTMessageContentsXML
                             Dim dispositionCode As String = String.Empty
@@ -343,10 +343,10 @@ Partial Public Class ObrefenEBTHostService
                             End Select
                             ' The disposition is padded to four characters ("S   "), so it is
                             ' trimmed before comparing. Every message type that got an "S" is
-                            ' counted here, not only benefit adjustments. A type not listed above
-                            ' leaves the disposition empty, so it is never counted.
+                            ' counted here. A type not listed above leaves the disposition empty,
+                            ' so it is never counted.
                             If dispositionCode.Trim.Equals("S".Trim, StringComparison.CurrentCultureIgnoreCase) Then
-                                benefitsSent = benefitsSent + 1
+                                messagesSucceeded = messagesSucceeded + 1
                             End If
                         Next
 #End Region
@@ -356,13 +356,13 @@ Partial Public Class ObrefenEBTHostService
             End If
             ' The count is widened to Long before the shift. Shifting a 32-bit Integer by 32 would
             ' leave it unchanged.
-            Dim sumTotal As Long = messagesTruesend
+            Dim sumTotal As Long = messagesToResend
             ' The return value packs two counts into one Long: the messages attempted go in the
             ' high 32 bits and the successes in the low 32 bits. For example, 5 attempted and 3
             ' successful gives (5 << 32) + 3 = 21474836483. Callers split it with "value >> 32"
             ' and "value And &HFFFFFFFF".
             sumTotal = sumTotal << 32
-            retVal = sumTotal + benefitsSent
+            retVal = sumTotal + messagesSucceeded
 
         Catch ex As Exception
             errorId = WriteErrorLogs(ex, sessionId, errorId, "WCF Services - ResendMessages")

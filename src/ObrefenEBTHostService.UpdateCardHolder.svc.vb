@@ -50,12 +50,12 @@ Partial Public Class ObrefenEBTHostService
             'Step. 2 Connecting the TALMEBEX Web services
 
             If connectedType <> ServiceModel.ConnectedTypes.Online Then
-                Dim talmebexSystem = New Datasets.ObrefenEBTHostDataUtility().GetSystemParameters().Tables(0)
-                Dim interfaceUser = DirectCast(talmebexSystem.Rows(0)(0), String)
-                Dim interfacePwd = DirectCast(talmebexSystem.Rows(0)(1), String)
-                Dim interfaceTimes = DirectCast(talmebexSystem.Rows(0)(2), Integer)
-                Dim interfaceTimeOuts = DirectCast(talmebexSystem.Rows(0)(3), Decimal)
-                Dim interfaceURLs = DirectCast(talmebexSystem.Rows(0)(4), String)
+                Dim systemParameters = New Datasets.ObrefenEBTHostDataUtility().GetSystemParameters().Tables(0)
+                Dim interfaceUser = DirectCast(systemParameters.Rows(0)(0), String)
+                Dim interfacePwd = DirectCast(systemParameters.Rows(0)(1), String)
+                Dim interfaceTimes = DirectCast(systemParameters.Rows(0)(2), Integer)
+                Dim interfaceTimeout = DirectCast(systemParameters.Rows(0)(3), Decimal)
+                Dim interfaceURL = DirectCast(systemParameters.Rows(0)(4), String)
                 Dim misResponseCode As String
                 Dim logResponseCode As String = String.Empty
                 interfaceTimes = interfaceTimes + 1
@@ -90,7 +90,7 @@ Partial Public Class ObrefenEBTHostService
                     While interfaceTimes > 0
                         Try
                             Dim updateCardHolderReturn As Task(Of String) = Task.Factory.StartNew(Function() serviceMIS.UpdateCardHolder(householdId, eWICCardNUmber, cardStatusCode, cardStatusReasonCode, cardStatusDate, replacementWICCardNumber, cardHolderTypeCode, cardHolderPerson, securityObject))
-                            updateCardHolderReturn.Wait(Convert.ToInt32(interfaceTimeOuts * 1000))
+                            updateCardHolderReturn.Wait(Convert.ToInt32(interfaceTimeout * 1000))
 
                             If updateCardHolderReturn.IsCompleted Then
                                 misResponseCode = updateCardHolderReturn.Result
@@ -172,12 +172,12 @@ Partial Public Class ObrefenEBTHostService
                     '02. Using Interface Service and sign-on
                     Dim serviceMIS As MISInterfaceService
                     serviceMIS = New MISInterfaceService
-                    serviceMIS.Url = interfaceURLs
+                    serviceMIS.Url = interfaceURL
                     '03. Walk through the loop
                     While interfaceTimes > 0
                         Try
                             Dim updateCardHolderReturn As Task(Of String) = Task.Factory.StartNew(Function() serviceMIS.UpdateCardHolder(householdId, eWICCardNUmber, cardStatusCode, cardStatusReasonCode, cardStatusDate, replacementWICCardNumber, cardHolderTypeCode, cardHolderPerson, securityObject))
-                            updateCardHolderReturn.Wait(Convert.ToInt32(interfaceTimeOuts * 1000))
+                            updateCardHolderReturn.Wait(Convert.ToInt32(interfaceTimeout * 1000))
 
                             If updateCardHolderReturn.IsCompleted Then
                                 misResponseCode = updateCardHolderReturn.Result
@@ -261,10 +261,10 @@ Partial Public Class ObrefenEBTHostService
             End If
 
 
-        Catch eValidation As EBTMessageLogException
+        Catch eLog As EBTMessageLogException
             Dim errorService As New ErrorLoggingServices.Services.ErrorLoggingService
             If Not sessionExpired Then
-                errorID = WriteErrorLogs(eValidation, sessionID, errorID, "WCF Services - UpdateCardHolder")
+                errorID = WriteErrorLogs(eLog, sessionID, errorID, "WCF Services - UpdateCardHolder")
             End If
             ebtResponse.result = "-" & ebtResponse.result
         Catch e As Exception

@@ -30,7 +30,7 @@ Partial Public Class ObrefenEBTHostService
 
         Dim returnObj As New EBTHostResponse(Of String)
 
-        Dim tryCount As Integer = 0
+        Dim errorId As Integer = 0
 
         Dim SessionExpiredFlag As Boolean = False
 
@@ -183,7 +183,7 @@ Partial Public Class ObrefenEBTHostService
                             codeTrace = "A".PadRight(4)
                             HandleAggregateExceptions(aggEx, sessionID, _
                                                       "Obrefen - UpdateEBA", _
-                                                      tryCount)
+                                                      errorId)
                             retries -= 1
 
 
@@ -195,8 +195,8 @@ Partial Public Class ObrefenEBTHostService
                             codeTrace = "A".PadRight(4)
 
 
-                            tryCount = WriteErrorLogs(ex, sessionID, _
-                                                            tryCount, "Obrefen - UpdateEBA")
+                            errorId = WriteErrorLogs(ex, sessionID, _
+                                                            errorId, "Obrefen - UpdateEBA")
                             retries -= 1
                         End Try
 
@@ -297,7 +297,7 @@ Partial Public Class ObrefenEBTHostService
                             codeTrace = "A".PadRight(4)
                             HandleAggregateExceptions(aggEx, sessionID, _
                                                       "Obrefen - UpdateEBA", _
-                                                      tryCount)
+                                                      errorId)
                             retries -= 1
 
 
@@ -309,8 +309,8 @@ Partial Public Class ObrefenEBTHostService
                             codeTrace = "A".PadRight(4)
 
 
-                            tryCount = WriteErrorLogs(ex, sessionID, _
-                                                            tryCount, "Obrefen - UpdateEBA")
+                            errorId = WriteErrorLogs(ex, sessionID, _
+                                                            errorId, "Obrefen - UpdateEBA")
                             retries -= 1
                         End Try
 
@@ -360,8 +360,8 @@ Partial Public Class ObrefenEBTHostService
             Dim errLogService As New ErrorLoggingService
 
             If Not SessionExpiredFlag Then
-                tryCount = WriteErrorLogs(ex, sessionID, _
-                                                tryCount, "WCF Services - UpdateEBA")
+                errorId = WriteErrorLogs(ex, sessionID, _
+                                                errorId, "WCF Services - UpdateEBA")
             End If
 
             returnObj.result = "-" & returnObj.result
@@ -371,10 +371,10 @@ Partial Public Class ObrefenEBTHostService
 
             If Not SessionExpiredFlag Then
 
-                tryCount = WriteErrorLogs(ex, sessionID, tryCount, "WCF Services - UpdateEBA")
+                errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - UpdateEBA")
             End If
 
-            Dim svcex = New TALMEBEXServiceException(tryCount, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
+            Dim svcex = New TALMEBEXServiceException(errorId, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
 
             Throw New FaultException(Of TALMEBEXServiceException)(svcex, New FaultReason(svcex.Message), New FaultCode("Service"))
 
@@ -397,7 +397,7 @@ Partial Public Class ObrefenEBTHostService
 
         Dim returnObj As New EBTHostResponse(Of String)
 
-        Dim tryCount As Integer = 0
+        Dim errorId As Integer = 0
 
         Dim SessionExpiredFlag As Boolean = False
 
@@ -515,7 +515,7 @@ Partial Public Class ObrefenEBTHostService
                         HandleAggregateExceptions(aggEx, _
                                                   sessionID, _
                                                   "Obrefen - UnlockPIN", _
-                                                  tryCount)
+                                                  errorId)
                         retries -= 1
 
                     Catch ex As Exception
@@ -526,7 +526,7 @@ Partial Public Class ObrefenEBTHostService
                         codeTrace = "A".PadRight(4)
 
 
-                        tryCount = WriteErrorLogs(ex, sessionID, tryCount, "Obrefen - UnlockPIN")
+                        errorId = WriteErrorLogs(ex, sessionID, errorId, "Obrefen - UnlockPIN")
                         'The error has already been logged above,
                         'so retries is set to zero to get out of the do loop
                         retries = 0
@@ -606,7 +606,7 @@ Partial Public Class ObrefenEBTHostService
                         HandleAggregateExceptions(aggEx, _
                                                   sessionID, _
                                                   "Obrefen - UnlockPIN", _
-                                                  tryCount)
+                                                  errorId)
                         retries -= 1
 
                     Catch ex As Exception
@@ -617,8 +617,8 @@ Partial Public Class ObrefenEBTHostService
                         codeTrace = "A".PadRight(4)
 
 
-                        tryCount = WriteErrorLogs(ex, sessionID, _
-                                                        tryCount, "Obrefen - UnlockPIN")
+                        errorId = WriteErrorLogs(ex, sessionID, _
+                                                        errorId, "Obrefen - UnlockPIN")
                         retries -= 1
                     End Try
                 Loop
@@ -651,8 +651,8 @@ Partial Public Class ObrefenEBTHostService
             Dim errLogService As New ErrorLoggingService
 
             If Not SessionExpiredFlag Then
-                tryCount = WriteErrorLogs(ex, sessionID, _
-                                                tryCount, "WCF Services - UnlockPIN")
+                errorId = WriteErrorLogs(ex, sessionID, _
+                                                errorId, "WCF Services - UnlockPIN")
             End If
 
             returnObj.result = "-" & returnObj.result
@@ -662,10 +662,10 @@ Partial Public Class ObrefenEBTHostService
 
             If Not SessionExpiredFlag Then
 
-                tryCount = WriteErrorLogs(ex, sessionID, tryCount, "WCF Services - UnlockPIN")
+                errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - UnlockPIN")
             End If
 
-            Dim svcex = New TALMEBEXServiceException(tryCount, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
+            Dim svcex = New TALMEBEXServiceException(errorId, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
 
             Throw New FaultException(Of TALMEBEXServiceException)(svcex, New FaultReason(svcex.Message), New FaultCode("Service"))
 
@@ -684,7 +684,7 @@ Partial Public Class ObrefenEBTHostService
                                   ByVal connectedType As Byte, _
                                   ByVal cardholderEntity As CardHolderAddEntity) As EBTHostResponse(Of String) Implements IObrefenEBTHostService.AddCardHolder
 
-        Dim tryCount As Integer
+        Dim errorId As Integer
 
 
         Try
@@ -713,9 +713,9 @@ Partial Public Class ObrefenEBTHostService
         Catch ex As Exception
 
 
-            tryCount = WriteErrorLogs(ex, sessionID, tryCount, "WCF Services - AddCardHolder")
+            errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - AddCardHolder")
 
-            Dim svcex = New TALMEBEXServiceException(tryCount, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
+            Dim svcex = New TALMEBEXServiceException(errorId, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
 
             Throw New FaultException(Of TALMEBEXServiceException)(svcex, New FaultReason(svcex.Message), New FaultCode("Service"))
 

@@ -35,16 +35,16 @@ Partial Public Class ObrefenEBTHostService
 
     Private Function ExtractMessage(Of T)(ByVal xmlStr As String) As T
         Dim r As XmlReader = XmlReader.Create(New StringReader(xmlStr))
-        Dim XRSSerialiZer As New DataContractSerializer(GetType(T))
-        Dim parameters As T = CType(XRSSerialiZer.ReadObject(r), T)
+        Dim serializer As New DataContractSerializer(GetType(T))
+        Dim parameters As T = CType(serializer.ReadObject(r), T)
         Return parameters
     End Function
 
     Private Function SerializeTheResponse(Of T)(ByVal entity As T) As String
         Dim w As New StringWriter
         Dim xtw As XmlWriter = XmlWriter.Create(w)
-        Dim XRSSerialiZer As New XmlSerializer(GetType(T))
-        XRSSerialiZer.Serialize(xtw, entity)
+        Dim serializer As New XmlSerializer(GetType(T))
+        serializer.Serialize(xtw, entity)
         xtw.Close()
 
         Return w.GetStringBuilder().ToString()
@@ -104,8 +104,8 @@ Partial Public Class ObrefenEBTHostService
             Dim xtw As XmlWriter
             Dim w As New StringWriter
             xtw = XmlWriter.Create(w)
-            Dim XRSSerialiZer As New DataContractSerializer(GetType(T))
-            XRSSerialiZer.WriteObject(xtw, parameters)
+            Dim serializer As New DataContractSerializer(GetType(T))
+            serializer.WriteObject(xtw, parameters)
             xtw.Close()
 
             parametersXml = w.GetStringBuilder().ToString()
@@ -220,7 +220,7 @@ Partial Public Class ObrefenEBTHostService
 
         Dim returnValue As New EBTHostResponse(Of String)
 
-        Dim i As Integer = 0
+        Dim errorId As Integer = 0
         Dim IsSessionTimeOut As Boolean = False
 
         Try
@@ -386,11 +386,11 @@ Partial Public Class ObrefenEBTHostService
 
                             returnCode = "A".PadRight(4)
 
-                            HandleAggregateExceptions(ex, sessionID, "Obrefen - AddCardHolder", i)
+                            HandleAggregateExceptions(ex, sessionID, "Obrefen - AddCardHolder", errorId)
 
                             noOfTries -= 1
 
-                        Catch ex1 As Exception
+                        Catch ex As Exception
 
                             returnValue.SecurityToken = security.SecurityToken
                             returnValue.result = "9999"
@@ -398,7 +398,7 @@ Partial Public Class ObrefenEBTHostService
                             returnCode = "A".PadRight(4)
 
                             'Begin logging - Write the inner exceptions to system exceptions table
-                            i = WriteErrorLogs(ex1, sessionID, i, "Obrefen - AddCardHolder")
+                            errorId = WriteErrorLogs(ex, sessionID, errorId, "Obrefen - AddCardHolder")
 
 
                             noOfTries -= 1
@@ -507,17 +507,17 @@ Partial Public Class ObrefenEBTHostService
 
                             End Select
 
-                        Catch ex3 As AggregateException
+                        Catch ex As AggregateException
                             returnValue.SecurityToken = security.SecurityToken
                             returnValue.result = "9999"
 
                             returnCode = "A".PadRight(4)
 
-                            HandleAggregateExceptions(ex3, sessionID, "Obrefen - AddCardHolder", i)
+                            HandleAggregateExceptions(ex, sessionID, "Obrefen - AddCardHolder", errorId)
 
                             noOfTries -= 1
 
-                        Catch ex4 As Exception
+                        Catch ex As Exception
 
                             returnValue.SecurityToken = security.SecurityToken
                             returnValue.result = "9999"
@@ -525,7 +525,7 @@ Partial Public Class ObrefenEBTHostService
                             returnCode = "A".PadRight(4)
 
                             'Begin logging - Write the inner exceptions to system exceptions table
-                            i = WriteErrorLogs(ex4, sessionID, i, "Obrefen - AddCardHolder")
+                            errorId = WriteErrorLogs(ex, sessionID, errorId, "Obrefen - AddCardHolder")
 
 
                             noOfTries -= 1
@@ -583,7 +583,7 @@ Partial Public Class ObrefenEBTHostService
         Catch ex As EBTMessageLogException
             Dim errorlog = New ErrorLoggingService
             If Not IsSessionTimeOut Then
-                i = WriteErrorLogs(ex, sessionID, i, "WCF Services - AddCardHolder")
+                errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - AddCardHolder")
             End If
 
             returnValue.result = "-" & returnValue.result
@@ -591,10 +591,10 @@ Partial Public Class ObrefenEBTHostService
         Catch ex As Exception
             Dim errorlog = New ErrorLoggingService
             If Not IsSessionTimeOut Then
-                i = WriteErrorLogs(ex, sessionID, i, "WCF Services - AddCardHolder")
+                errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - AddCardHolder")
             End If
             'ErrorLogging end
-            Dim returnEx As New TALMEBEXServiceException(i, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
+            Dim returnEx As New TALMEBEXServiceException(errorId, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
             Throw New FaultException(Of TALMEBEXServiceException)(returnEx, New FaultReason(returnEx.Message), New FaultCode("Service"))
         End Try
 
@@ -610,7 +610,7 @@ Partial Public Class ObrefenEBTHostService
 
         Dim returnValue As New EBTHostResponse(Of String)
 
-        Dim i As Integer = 0
+        Dim errorId As Integer = 0
         Dim IsSessionTimeOut As Boolean = False
         Try
 
@@ -636,7 +636,7 @@ Partial Public Class ObrefenEBTHostService
         Catch ex As EBTMessageLogException
             Dim errorlog = New ErrorLoggingService
             If Not IsSessionTimeOut Then
-                i = WriteErrorLogs(ex, sessionID, i, "WCF Services - AdjustBenefits")
+                errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - AdjustBenefits")
             End If
 
             returnValue.result = "-" & returnValue.result
@@ -644,10 +644,10 @@ Partial Public Class ObrefenEBTHostService
         Catch ex As Exception
 
             If Not IsSessionTimeOut Then
-                i = WriteErrorLogs(ex, sessionID, i, "WCF Services - AdjustBenefits")
+                errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - AdjustBenefits")
             End If
 
-            Dim returnEx As New TALMEBEXServiceException(i, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
+            Dim returnEx As New TALMEBEXServiceException(errorId, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
             Throw New FaultException(Of TALMEBEXServiceException)(returnEx, New FaultReason(returnEx.Message), New FaultCode("Service"))
         End Try
 
@@ -658,7 +658,7 @@ Partial Public Class ObrefenEBTHostService
 
         Dim returnValue As New EBTHostResponse(Of String)
 
-        Dim i As Integer = 0
+        Dim errorId As Integer = 0
         Dim IsSessionTimeOut As Boolean = False
 
         Try
@@ -689,16 +689,16 @@ Partial Public Class ObrefenEBTHostService
         Catch ex As EBTMessageLogException
             Dim errorlog = New ErrorLoggingService
             If Not IsSessionTimeOut Then
-                i = WriteErrorLogs(ex, sessionID, i, "WCF Services - AdjustBenefits")
+                errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - AdjustBenefits")
             End If
             returnValue.result = "-" & returnValue.result
 
             'Code below returns back the return value to GridView Page
         Catch ex As Exception
             If Not IsSessionTimeOut Then
-                i = WriteErrorLogs(ex, sessionID, i, "WCF Services - Adjustbenefits")
+                errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - Adjustbenefits")
             End If
-            Dim returnEx As New TALMEBEXServiceException(i, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
+            Dim returnEx As New TALMEBEXServiceException(errorId, ex.Message, ex.StackTrace, ex.Source, ex.InnerException)
             Throw New FaultException(Of TALMEBEXServiceException)(returnEx, New FaultReason(returnEx.Message), New FaultCode("Service"))
         End Try
 
