@@ -344,8 +344,8 @@ Partial Public Class ObrefenEBTHostService
                     ldg.Diffgram = diffgram
                     ldg.InsertDt = DateTime.UtcNow
                     ldg.UpdateDt = DateTime.UtcNow
-                    DirectCast(ldg, TALMEBEX.Services.Base.BusinessObjects.WICBusinessObject).isNew = True
-                    DirectCast(dgEntity.LaptopDiffgramList, List(Of TALMEBEX.Services.Disconnected.BusinessObjects.LaptopDiffgram)).Add(ldg)
+                    ldg.isNew = True
+                    dgEntity.LaptopDiffgramList.Add(ldg)
 
                     dg.SaveDiffgrams(dgEntity)
                 End Using

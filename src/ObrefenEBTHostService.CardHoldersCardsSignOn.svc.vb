@@ -79,8 +79,7 @@ Partial Public Class ObrefenEBTHostService
                 Dim misClient As New ObrefenMISIntrfaceService.MISInterfaceClient
                 While EBTHostRetryCount > 0
                     Try
-                        Dim call1 = Function() misClient.GetCardHoldersCards(householdId, eWICCardNUmber, searchStartDate, searchEndDate, cardStatusCode, cardholderTypeCode, maximumRequestedCount, misSecurity)
-                        Dim searchTask = Task.Factory.StartNew(call1)
+                        Dim searchTask = Task.Factory.StartNew(Function() misClient.GetCardHoldersCards(householdId, eWICCardNUmber, searchStartDate, searchEndDate, cardStatusCode, cardholderTypeCode, maximumRequestedCount, misSecurity))
                         searchTask.Wait(Convert.ToInt32(EBTHostTimeoutPeriod * 1000))
                         Dim searchResult As ObrefenMISIntrfaceService.CardholderSearchResultObject()
                         If searchTask.IsCompleted Then
@@ -206,8 +205,7 @@ Partial Public Class ObrefenEBTHostService
                 While EBTHostRetryCount > 0
                     Try
                         Dim searchResult As CardholderSearchResultObject() = Nothing
-                        Dim call1 = Function() missvc.GetCardHoldersCards(householdId, eWICCardNUmber, searchStartDate, searchEndDate, cardStatusCode, cardholderTypeCode, maximumRequestedCount, soapSecurity)
-                        Dim searchTask = Task.Factory.StartNew(call1)
+                        Dim searchTask = Task.Factory.StartNew(Function() missvc.GetCardHoldersCards(householdId, eWICCardNUmber, searchStartDate, searchEndDate, cardStatusCode, cardholderTypeCode, maximumRequestedCount, soapSecurity))
                         searchTask.Wait(Convert.ToInt32(EBTHostTimeoutPeriod * 1000))
                         If searchTask.IsCompleted Then
                             searchResult = searchTask.Result
@@ -323,7 +321,6 @@ Partial Public Class ObrefenEBTHostService
 
 
         Catch ex As EBTMessageLogException
-            Dim tempLog As New TALMEBEX.ErrorLoggingServices.Services.ErrorLoggingService
             If Not sessionInvalid Then errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - GetCardHoldersCards")
             ' Signal back to the client 
             If response.result.Count > 0 Then
@@ -439,10 +436,7 @@ Partial Public Class ObrefenEBTHostService
                 Dim misClient As New ObrefenMISIntrfaceService.MISInterfaceClient
                 While retryCount > 0
                     Try
-                        Dim call1 = Function()
-                                        Return misClient.SignOn(userID, password)
-                                    End Function
-                        Dim signOnTask = Task.Factory.StartNew(call1)
+                        Dim signOnTask = Task.Factory.StartNew(Function() misClient.SignOn(userID, password))
                         signOnTask.Wait(Convert.ToInt32(timeoutSeconds * 1000))
                         If signOnTask.IsCompleted Then
                             serviceResponse = signOnTask.Result
@@ -476,10 +470,7 @@ Partial Public Class ObrefenEBTHostService
                 missvc.Url = URL
                 While retryCount > 0
                     Try
-                        Dim call1 = Function()
-                                        Return missvc.SignOn(userID, password)
-                                    End Function
-                        Dim signOnTask = Task.Factory.StartNew(call1)
+                        Dim signOnTask = Task.Factory.StartNew(Function() missvc.SignOn(userID, password))
                         signOnTask.Wait(Convert.ToInt32(timeoutSeconds * 1000))
                         If signOnTask.IsCompleted Then
                             serviceResponse = signOnTask.Result

@@ -64,8 +64,7 @@ Partial Public Class ObrefenEBTHostService
             If connectedType <> 2 Then
 
                 'get credentials and data services url from database
-                Dim dataservice As TALMEBEX.Services.ObrefenEBTHost.Datasets.ObrefenEBTHostDataUtility = New TALMEBEX.Services.ObrefenEBTHost.Datasets.ObrefenEBTHostDataUtility()
-                Dim dataTable As System.Data.DataTable = dataservice.GetSystemParameters().Tables(0)
+                Dim dataTable As System.Data.DataTable = New TALMEBEX.Services.ObrefenEBTHost.Datasets.ObrefenEBTHostDataUtility().GetSystemParameters().Tables(0)
                 Dim SignOnUserName As String = DirectCast(dataTable.Rows(0)(0), String)
                 Dim SignOnPassword As String = DirectCast(dataTable.Rows(0)(1), String)
                 Dim retryLimit As Integer = DirectCast(dataTable.Rows(0)(2), Integer)
@@ -316,8 +315,6 @@ Partial Public Class ObrefenEBTHostService
             End If
 
         Catch ex As EBTMessageLogException
-
-            Dim logService As New ErrorLoggingServices.Services.ErrorLoggingService()
 
             'write the error message and exception to error log table
             If Not isSessionInvalid Then

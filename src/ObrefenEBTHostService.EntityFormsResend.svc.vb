@@ -180,9 +180,9 @@ Partial Public Class ObrefenEBTHostService
             Dim msgConvertor As New MessageLogConvertor
             msgLogEntity = msgConvertor.LoadDatasetIntoCollection(msgLogDataset)
 
-            If Not (CType(msgLogEntity.EBTMessageLogList, System.Collections.Generic.List(Of EBTMessageLog)) Is Nothing) AndAlso CType(msgLogEntity.EBTMessageLogList, System.Collections.Generic.List(Of EBTMessageLog)).Count > 0 Then
+            If Not (msgLogEntity.EBTMessageLogList Is Nothing) AndAlso msgLogEntity.EBTMessageLogList.Count > 0 Then
 #Region "If etms lookup messages are found in the messageLog table"
-                For Each log As EBTMessageLog In CType(msgLogEntity.EBTMessageLogList, System.Collections.Generic.List(Of EBTMessageLog))
+                For Each log As EBTMessageLog In msgLogEntity.EBTMessageLogList
                     Dim messageContents As String = log.EBTMessageContentsXML
                     Dim dispositionCode As String = String.Empty
                     Dim ReturnCode As String = String.Empty

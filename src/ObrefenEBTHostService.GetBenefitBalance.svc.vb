@@ -456,7 +456,6 @@ Partial Public Class ObrefenEBTHostService
             End If
 
         Catch ex As EBTMessageLogException
-            Dim errorLoggingServiceClient As New ErrorLoggingServices.Services.ErrorLoggingService
             If Not isSessionInvalid Then _
                 serviceExceptionId = WriteErrorLogs(ex, sessionID, serviceExceptionId, "WCF Services - GetBenefitBalance")
 

@@ -262,7 +262,6 @@ Partial Public Class ObrefenEBTHostService
 
 
         Catch eLog As EBTMessageLogException
-            Dim errorService As New ErrorLoggingServices.Services.ErrorLoggingService
             If Not sessionExpired Then
                 errorID = WriteErrorLogs(eLog, sessionID, errorID, "WCF Services - UpdateCardHolder")
             End If

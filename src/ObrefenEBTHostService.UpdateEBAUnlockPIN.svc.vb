@@ -357,8 +357,6 @@ Partial Public Class ObrefenEBTHostService
 
         Catch ex As EBTMessageLogException
 
-            Dim errLogService As New ErrorLoggingService
-
             If Not SessionExpiredFlag Then
                 errorId = WriteErrorLogs(ex, sessionID, _
                                                 errorId, "WCF Services - UpdateEBA")
@@ -647,8 +645,6 @@ Partial Public Class ObrefenEBTHostService
             End Select
 
         Catch ex As EBTMessageLogException
-
-            Dim errLogService As New ErrorLoggingService
 
             If Not SessionExpiredFlag Then
                 errorId = WriteErrorLogs(ex, sessionID, _

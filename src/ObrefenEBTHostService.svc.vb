@@ -36,8 +36,7 @@ Partial Public Class ObrefenEBTHostService
     Private Function ExtractMessage(Of T)(ByVal xmlStr As String) As T
         Dim r As XmlReader = XmlReader.Create(New StringReader(xmlStr))
         Dim serializer As New DataContractSerializer(GetType(T))
-        Dim parameters As T = CType(serializer.ReadObject(r), T)
-        Return parameters
+        Return CType(serializer.ReadObject(r), T)
     End Function
 
     Private Function SerializeTheResponse(Of T)(ByVal entity As T) As String
@@ -581,7 +580,6 @@ Partial Public Class ObrefenEBTHostService
 
             'Code below returns back the return value to GridView Page
         Catch ex As EBTMessageLogException
-            Dim errorlog = New ErrorLoggingService
             If Not IsSessionTimeOut Then
                 errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - AddCardHolder")
             End If
@@ -589,7 +587,6 @@ Partial Public Class ObrefenEBTHostService
             returnValue.result = "-" & returnValue.result
 
         Catch ex As Exception
-            Dim errorlog = New ErrorLoggingService
             If Not IsSessionTimeOut Then
                 errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - AddCardHolder")
             End If
@@ -634,7 +631,6 @@ Partial Public Class ObrefenEBTHostService
 
             'Code below returns back the return value to GridView Page
         Catch ex As EBTMessageLogException
-            Dim errorlog = New ErrorLoggingService
             If Not IsSessionTimeOut Then
                 errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - AdjustBenefits")
             End If
@@ -687,7 +683,6 @@ Partial Public Class ObrefenEBTHostService
 
             'Code below returns back the return value to GridView Page
         Catch ex As EBTMessageLogException
-            Dim errorlog = New ErrorLoggingService
             If Not IsSessionTimeOut Then
                 errorId = WriteErrorLogs(ex, sessionID, errorId, "WCF Services - AdjustBenefits")
             End If
