@@ -36,14 +36,14 @@ Partial Public Class ObrefenEBTHostService
             ' Disconnected mode (connectedType 2) never calls the host. The entity is only
             ' compressed here and stored as a diffgram further down, and the response carries
             ' an empty result.
-            If connectedType = 2 Then
+            If connectedType = ConnectedTypes.Online Then
                 ' The compressed bytes are the diffgram stored at the end of the method.
                 Using gZip As New Microsoft.ServiceModel.Samples.GZipCompression(Of BenefitEntity)()
                     diffgram = gZip.Compress(bfEntity)
                 End Using
             End If
 
-            If connectedType <> 2 Then
+            If connectedType <> ConnectedTypes.Online Then
 
                 '---Get System Configuration Params---'
                 Dim objDT As DataTable = New TALMEBEX.Services.ObrefenEBTHost.Datasets.ObrefenEBTHostDataUtility().GetSystemParameters.Tables(0)
@@ -142,7 +142,7 @@ Partial Public Class ObrefenEBTHostService
                                     response.result = serviceResult
                                     ' Status codes are padded to four characters, so "T"
                                     ' becomes "T   ".
-                                    txnStatus = "T".PadRight(4)
+                                    txnStatus = EBTMessageDisposition.Timeout.PadRight(4)
                                     retryCtr -= 1
 
                                 ' Codes 0000 and 0018 both count as success and stop retrying.
@@ -150,7 +150,7 @@ Partial Public Class ObrefenEBTHostService
                                 OrElse (serviceResult.Equals("0018"))
                                     response.SecurityToken = security.SecurityToken
                                     response.result = serviceResult
-                                    txnStatus = "S".PadRight(4)
+                                    txnStatus = EBTMessageDisposition.Success.PadRight(4)
                                     retryCtr = 0
 
                                 ' Codes 0003 and 0011 trigger a sign-on for a new token.
@@ -159,7 +159,7 @@ Partial Public Class ObrefenEBTHostService
                                 Case serviceResult.Equals("0003") OrElse serviceResult.Equals("0011")
                                     response.SecurityToken = security.SecurityToken
                                     response.result = serviceResult
-                                    txnStatus = "A".PadRight(4)
+                                    txnStatus = EBTMessageDisposition.Abnormal.PadRight(4)
 
                                     '---Call Obrefen SignOn method to request a new TOKEN ID from Obrefen End---'
                                     serviceResult = obrefenWebServiceClient.SignOn(vendorUserID, vendorPwd)
@@ -179,7 +179,7 @@ Partial Public Class ObrefenEBTHostService
                                 Case Else
                                     response.SecurityToken = security.SecurityToken
                                     response.result = serviceResult
-                                    txnStatus = "A".PadRight(4)
+                                    txnStatus = EBTMessageDisposition.Abnormal.PadRight(4)
                                     retryCtr = 0
 
                             End Select
@@ -187,13 +187,13 @@ Partial Public Class ObrefenEBTHostService
                         Catch e As AggregateException
                             response.SecurityToken = security.SecurityToken
                             response.result = "9999"
-                            txnStatus = "A".PadRight(4)
+                            txnStatus = EBTMessageDisposition.Abnormal.PadRight(4)
                             HandleAggregateExceptions(e, sessionId, "Obrefen - AdjustBenefits", errorId)
                             retryCtr -= 1
                         Catch ex As Exception
                             response.SecurityToken = security.SecurityToken
                             response.result = "9999"
-                            txnStatus = "A".PadRight(4)
+                            txnStatus = EBTMessageDisposition.Abnormal.PadRight(4)
                             ' WriteErrorLogs returns the error id, which is carried into
                             ' later calls.
                             errorId = WriteErrorLogs(ex, sessionId, errorId, "Obrefen - AdjustBenefits")
@@ -268,20 +268,20 @@ Partial Public Class ObrefenEBTHostService
                                 Case String.IsNullOrWhiteSpace(serviceResult)
                                     response.SecurityToken = security.SecurityToken
                                     response.result = serviceResult
-                                    txnStatus = "T".PadRight(4)
+                                    txnStatus = EBTMessageDisposition.Timeout.PadRight(4)
                                     retryCtr -= 1
 
                                 Case serviceResult.Equals("0000") _
                                 OrElse (serviceResult.Equals("0018"))
                                     response.SecurityToken = security.SecurityToken
                                     response.result = serviceResult
-                                    txnStatus = "S".PadRight(4)
+                                    txnStatus = EBTMessageDisposition.Success.PadRight(4)
                                     retryCtr = 0
 
                                 Case serviceResult.Equals("0003") OrElse serviceResult.Equals("0011")
                                     response.SecurityToken = security.SecurityToken
                                     response.result = serviceResult
-                                    txnStatus = "A".PadRight(4)
+                                    txnStatus = EBTMessageDisposition.Abnormal.PadRight(4)
 
                                     '---Call Obrefen SignOn method to request a new TOKEN ID from Obrefen End---'
                                     serviceResult = obrefenWebServiceClient.SignOn(vendorUserID, vendorPwd)
@@ -296,7 +296,7 @@ Partial Public Class ObrefenEBTHostService
                                 Case Else
                                     response.SecurityToken = security.SecurityToken
                                     response.result = serviceResult
-                                    txnStatus = "A".PadRight(4)
+                                    txnStatus = EBTMessageDisposition.Abnormal.PadRight(4)
                                     retryCtr = 0
 
                             End Select
@@ -305,13 +305,13 @@ Partial Public Class ObrefenEBTHostService
                     Catch e As AggregateException
                         response.SecurityToken = security.SecurityToken
                         response.result = "9999"
-                        txnStatus = "A".PadRight(4)
+                        txnStatus = EBTMessageDisposition.Abnormal.PadRight(4)
                         HandleAggregateExceptions(e, sessionId, "Obrefen - AdjustBenefits", errorId)
                         retryCtr -= 1
                     Catch ex As Exception
                         response.SecurityToken = security.SecurityToken
                         response.result = "9999"
-                        txnStatus = "A".PadRight(4)
+                        txnStatus = EBTMessageDisposition.Abnormal.PadRight(4)
                         errorId = WriteErrorLogs(ex, sessionId, errorId, "Obrefen - AdjustBenefits")
                         retryCtr -= 1
                     End Try
@@ -320,7 +320,7 @@ Partial Public Class ObrefenEBTHostService
 
                 ' Type 4 skips the message log. Every other connected type logs the request
                 ' with its final status and result.
-                If (connectedType <> 4) Then
+                If (connectedType <> ConnectedTypes.Offline) Then
                     SaveTheMessageLog(bfEntity, sessionId, incfID, txnStatus, response.result, Nothing, security)
                 End If
 
@@ -331,7 +331,7 @@ Partial Public Class ObrefenEBTHostService
             End If
 
             '---Save it to the Diffgram---'
-            If (connectedType = 2) Then
+            If (connectedType = ConnectedTypes.Online) Then
                 Using dg As New TALMEBEX.Disconnected.Services.DisconnectedDiffgramService
                     Dim dgEntity As New TALMEBEX.Services.Disconnected.BusinessObjects.DisconnectedDiffgramDatasetEntity
                     Dim ldg As New TALMEBEX.Services.Disconnected.BusinessObjects.LaptopDiffgram

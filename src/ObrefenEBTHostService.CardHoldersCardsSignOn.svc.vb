@@ -128,20 +128,20 @@ Partial Public Class ObrefenEBTHostService
                                 Case String.IsNullOrWhiteSpace(serviceResponseCode)
                                     response.SecurityToken = security.SecurityToken
                                     response.result = result
-                                    status = "T".PadRight(4)
+                                    status = EBTMessageDisposition.Timeout.PadRight(4)
                                     EBTHostRetryCount -= 1
                                 Case serviceResponseCode.Equals("0000") OrElse _
                                     serviceResponseCode.Equals("0018")
                                     response.SecurityToken = security.SecurityToken
                                     response.result = result
-                                    status = "S".PadRight(4)
+                                    status = EBTMessageDisposition.Success.PadRight(4)
                                     EBTHostRetryCount = 0
                                 Case serviceResponseCode.Equals("0003") OrElse _
                                      serviceResponseCode.Equals("0011")
                                     response.SecurityToken = security.SecurityToken
                                     response.result = result
                                     ''Re-sign on and try again
-                                    status = "A".PadRight(4)
+                                    status = EBTMessageDisposition.Abnormal.PadRight(4)
                                     serviceResponseCode = misClient.SignOn(EBTHostUsername, EBTHostPassword)
                                     If Not String.IsNullOrWhiteSpace(serviceResponseCode) Then
                                         misSecurity.SecurityToken = serviceResponseCode
@@ -151,7 +151,7 @@ Partial Public Class ObrefenEBTHostService
                                 Case Else
                                     response.SecurityToken = security.SecurityToken
                                     response.result = result
-                                    status = "A".PadRight(4)
+                                    status = EBTMessageDisposition.Abnormal.PadRight(4)
                                     EBTHostRetryCount = 0
                             End Select
                         Else
@@ -161,7 +161,7 @@ Partial Public Class ObrefenEBTHostService
                             Dim tempList As New List(Of ObrefenEBTHostBO.CardholderSearchResult)
                             tempList.Add(temp)
                             response.result = tempList
-                            status = "A".PadRight(4)
+                            status = EBTMessageDisposition.Abnormal.PadRight(4)
                             EBTHostRetryCount = 0
                         End If
                     Catch ex As AggregateException
@@ -171,7 +171,7 @@ Partial Public Class ObrefenEBTHostService
                         Dim failedList As New List(Of ObrefenEBTHostBO.CardholderSearchResult)
                         failedList.Add(failed)
                         response.result = failedList
-                        status = "A".PadRight(4)
+                        status = EBTMessageDisposition.Abnormal.PadRight(4)
                         HandleAggregateExceptions(ex, sessionID, "Obrefen - GetCardHoldersCards", errorId)
                         EBTHostRetryCount -= 1
                     Catch ex As Exception
@@ -181,7 +181,7 @@ Partial Public Class ObrefenEBTHostService
                         Dim failedList As New List(Of ObrefenEBTHostBO.CardholderSearchResult)
                         failedList.Add(failed)
                         response.result = failedList
-                        status = "A".PadRight(4)
+                        status = EBTMessageDisposition.Abnormal.PadRight(4)
                         errorId = WriteErrorLogs(ex, sessionID, errorId, "Obrefen - GetCardHoldersCards")
                         EBTHostRetryCount -= 1
                     End Try
@@ -252,20 +252,20 @@ Partial Public Class ObrefenEBTHostService
                                 Case String.IsNullOrWhiteSpace(serviceResponseCode)
                                     response.SecurityToken = security.SecurityToken
                                     response.result = result
-                                    status = "T".PadRight(4)
+                                    status = EBTMessageDisposition.Timeout.PadRight(4)
                                     EBTHostRetryCount -= 1
                                 Case serviceResponseCode.Equals("0000") OrElse _
                                     serviceResponseCode.Equals("0018")
                                     response.SecurityToken = security.SecurityToken
                                     response.result = result
-                                    status = "S".PadRight(4)
+                                    status = EBTMessageDisposition.Success.PadRight(4)
                                     EBTHostRetryCount = 0
                                 Case serviceResponseCode.Equals("0003") OrElse _
                                      serviceResponseCode.Equals("0011")
                                     response.SecurityToken = security.SecurityToken
                                     response.result = result
                                     '' Resign and redo
-                                    status = "A".PadRight(4)
+                                    status = EBTMessageDisposition.Abnormal.PadRight(4)
                                     serviceResponseCode = missvc.SignOn(EBTHostUsername, EBTHostPassword)
                                     If Not String.IsNullOrWhiteSpace(serviceResponseCode) Then
                                         soapSecurity.SecurityToken = serviceResponseCode
@@ -275,7 +275,7 @@ Partial Public Class ObrefenEBTHostService
                                 Case Else
                                     response.SecurityToken = security.SecurityToken
                                     response.result = result
-                                    status = "A".PadRight(4)
+                                    status = EBTMessageDisposition.Abnormal.PadRight(4)
                                     EBTHostRetryCount = 0
                             End Select
                         Else
@@ -285,7 +285,7 @@ Partial Public Class ObrefenEBTHostService
                             Dim tempList As New List(Of ObrefenEBTHostBO.CardholderSearchResult)
                             tempList.Add(temp)
                             response.result = tempList
-                            status = "A".PadRight(4)
+                            status = EBTMessageDisposition.Abnormal.PadRight(4)
                             EBTHostRetryCount = 0
                         End If
                     Catch ex As AggregateException
@@ -295,7 +295,7 @@ Partial Public Class ObrefenEBTHostService
                         Dim failedList As New List(Of ObrefenEBTHostBO.CardholderSearchResult)
                         failedList.Add(failed)
                         response.result = failedList
-                        status = "A".PadRight(4)
+                        status = EBTMessageDisposition.Abnormal.PadRight(4)
                         HandleAggregateExceptions(ex, sessionID, "Obrefen - GetCardHolderCards", errorId)
                         EBTHostRetryCount -= 1
                     Catch ex As Exception
@@ -305,7 +305,7 @@ Partial Public Class ObrefenEBTHostService
                         Dim failedList As New List(Of ObrefenEBTHostBO.CardholderSearchResult)
                         failedList.Add(failed)
                         response.result = failedList
-                        status = "A".PadRight(4)
+                        status = EBTMessageDisposition.Abnormal.PadRight(4)
                         errorId = WriteErrorLogs(ex, sessionID, errorId, "Obrefen - GetCardHolderCards")
                         EBTHostRetryCount -= 1
                     End Try
@@ -315,7 +315,7 @@ Partial Public Class ObrefenEBTHostService
             Dim ebtHostResponseCode As String = Nothing
             If response IsNot Nothing AndAlso response.result IsNot Nothing AndAlso response.result.Count > 0 Then ebtHostResponseCode = response.result(0).FunctionReturnCode
 
-            If connectedType <> 4 Then
+            If connectedType <> ConnectedTypes.Offline Then
                 SaveTheMessageLog(param, sessionID, incfID, status, ebtHostResponseCode, serializedResponse, security)
             End If
 

@@ -24,7 +24,7 @@ Partial Public Class ObrefenEBTHostService
         Try
             'check the session id for the web,non PR site and disconnected applications
             'in the disconnected applications the session id is equal to the disconnected session guid of the settings
-            If connectedType <> 4 Then
+            If connectedType <> ConnectedTypes.Offline Then
                 Using sessionService As New ActiveSessionService.Services.ActiveSessionService()
                     If (sessionService.IsSessionExist(sessionID) = False) Then
                         isSessionInvalid = True
@@ -53,7 +53,7 @@ Partial Public Class ObrefenEBTHostService
             'ebaDiffgram variable is used to hold the diffgram to insert into disconnected diffgram table
             ebaDiffgram = Nothing
 
-            If connectedType = 2 Then
+            If connectedType = ConnectedTypes.Online Then
                 '' Compress the EBT Entity data in to byte array
                 Using gZip As New Microsoft.ServiceModel.Samples.GZipCompression(Of TALMEBEX.Services.ObrefenEBTHost.BusinessObjects.EBAEntity)
                     ebaDiffgram = gZip.Compress(ebaEntity)
@@ -61,7 +61,7 @@ Partial Public Class ObrefenEBTHostService
             End If
 
             'call the EBT host service
-            If connectedType <> 2 Then
+            If connectedType <> ConnectedTypes.Online Then
 
                 'get credentials and data services url from database
                 Dim dataTable As System.Data.DataTable = New TALMEBEX.Services.ObrefenEBTHost.Datasets.ObrefenEBTHostDataUtility().GetSystemParameters().Tables(0)
@@ -127,19 +127,19 @@ Partial Public Class ObrefenEBTHostService
                                     'time elapsed and not got response, retry still the limit reached
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = statusCode
-                                    messageLogStatusCode = "T".PadRight(4)
+                                    messageLogStatusCode = EBTMessageDisposition.Timeout.PadRight(4)
                                     retryLimit -= 1
                                 Case (statusCode.Equals("0000") OrElse statusCode.Equals("0018"))
                                     'return success or man in middle response to related EBT host service
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = statusCode
-                                    messageLogStatusCode = "S".PadRight(4)
+                                    messageLogStatusCode = EBTMessageDisposition.Success.PadRight(4)
                                     retryLimit = 0
                                 Case (statusCode.Equals("0003") OrElse statusCode.Equals("0011"))
                                     'problem with security so relogin with same credentials
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = statusCode
-                                    messageLogStatusCode = "A".PadRight(4)
+                                    messageLogStatusCode = EBTMessageDisposition.Abnormal.PadRight(4)
 
                                     'relogin to service
                                     statusCode = miClient.SignOn(SignOnUserName, SignOnPassword)
@@ -157,20 +157,20 @@ Partial Public Class ObrefenEBTHostService
                                     'Except for P, A and S responses the host service will return NA (literal not available) do not retry in that case.
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = statusCode
-                                    messageLogStatusCode = "A".PadRight(4)
+                                    messageLogStatusCode = EBTMessageDisposition.Abnormal.PadRight(4)
                                     retryLimit = 0
                             End Select
                         Catch ex As System.AggregateException
                             returnObj.SecurityToken = security.SecurityToken
                             returnObj.result = "9999"
-                            messageLogStatusCode = "A".PadRight(4)
+                            messageLogStatusCode = EBTMessageDisposition.Abnormal.PadRight(4)
                             HandleAggregateExceptions(ex, sessionID, "Obrefen - CreateEBA", returnError)
                             'reduce retry count
                             retryLimit -= 1
                         Catch ex As Exception
                             returnObj.SecurityToken = security.SecurityToken
                             returnObj.result = "9999"
-                            messageLogStatusCode = "A".PadRight(4)
+                            messageLogStatusCode = EBTMessageDisposition.Abnormal.PadRight(4)
                             returnError = WriteErrorLogs(ex, sessionID, returnError, "Obrefen - CreateEBA")
                             'reduce retry count
                             retryLimit -= 1
@@ -231,19 +231,19 @@ Partial Public Class ObrefenEBTHostService
                                     'time elapsed and not got response, retry still the limit reached
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = statusCode
-                                    messageLogStatusCode = "T".PadRight(4)
+                                    messageLogStatusCode = EBTMessageDisposition.Timeout.PadRight(4)
                                     retryLimit -= 1
                                 Case (statusCode.Equals("0000") OrElse statusCode.Equals("0018"))
                                     'return success or man in middle response to related EBT host service
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = statusCode
-                                    messageLogStatusCode = "S".PadRight(4)
+                                    messageLogStatusCode = EBTMessageDisposition.Success.PadRight(4)
                                     retryLimit = 0
                                 Case (statusCode.Equals("0003") OrElse statusCode.Equals("0011"))
                                     'problem with security so relogin with same credentials
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = statusCode
-                                    messageLogStatusCode = "A".PadRight(4)
+                                    messageLogStatusCode = EBTMessageDisposition.Abnormal.PadRight(4)
 
                                     'relogin to service
                                     statusCode = client.SignOn(SignOnUserName, SignOnPassword)
@@ -261,20 +261,20 @@ Partial Public Class ObrefenEBTHostService
                                     'Except for P, A and S responses the host service will return NA (literal not available) do not retry in that case.
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = statusCode
-                                    messageLogStatusCode = "A".PadRight(4)
+                                    messageLogStatusCode = EBTMessageDisposition.Abnormal.PadRight(4)
                                     retryLimit = 0
                             End Select
                         Catch ex As System.AggregateException
                             returnObj.SecurityToken = security.SecurityToken
                             returnObj.result = "9999"
-                            messageLogStatusCode = "A".PadRight(4)
+                            messageLogStatusCode = EBTMessageDisposition.Abnormal.PadRight(4)
                             HandleAggregateExceptions(ex, sessionID, "Obrefen - CreateEBA", returnError)
                             'reduce retry count
                             retryLimit -= 1
                         Catch ex As Exception
                             returnObj.SecurityToken = security.SecurityToken
                             returnObj.result = "9999"
-                            messageLogStatusCode = "A".PadRight(4)
+                            messageLogStatusCode = EBTMessageDisposition.Abnormal.PadRight(4)
                             returnError = WriteErrorLogs(ex, sessionID, returnError, "Obrefen - CreateEBA")
                             'reduce retry count
                             retryLimit -= 1
@@ -286,7 +286,7 @@ Partial Public Class ObrefenEBTHostService
                 'save the transaction log (request and response message)
                 'not saving the message log for laptop user transaction
                 'in the case laptop user message logging done in disconnected sync process data saving code.
-                If connectedType <> 4 Then
+                If connectedType <> ConnectedTypes.Offline Then
                     SaveTheMessageLog(ebaEntity, sessionID, incfID, messageLogStatusCode, returnObj.result, Nothing, security)
                 End If
 
@@ -296,7 +296,7 @@ Partial Public Class ObrefenEBTHostService
             End If
 
             'create disconnected diffgram xml and save in disconnected database
-            If connectedType = 2 Then
+            If connectedType = ConnectedTypes.Online Then
                 Using disconnectedService As New DisconnectedDiffgramService()
 
                     Dim disconnectedDiffgramDatasetEntity As New DisconnectedDiffgramDatasetEntity

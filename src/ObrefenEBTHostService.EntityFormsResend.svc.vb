@@ -110,7 +110,7 @@ Partial Public Class ObrefenEBTHostService
 
         Try
             ' The caller's connectedType is not used here, and 4 is always passed.
-            returnResponse = UpdateCardHolder(sessionID, CByte(4), Nothing, cardHolderEntity.IncfId, cardHolderEntity.HouseholdId, cardHolderEntity.eWICCardNumber, cardHolderEntity.CardStatusCode, cardHolderEntity.CardStatusReasonCode, cardHolderEntity.CardStatusDate, cardHolderEntity.ReplacementWICCardNumber, cardHolderEntity.CardHolderTypeCode, cardHolderEntity.CardHolder, cardHolderEntity.Security)
+            returnResponse = UpdateCardHolder(sessionID, ConnectedTypes.Offline, Nothing, cardHolderEntity.IncfId, cardHolderEntity.HouseholdId, cardHolderEntity.eWICCardNumber, cardHolderEntity.CardStatusCode, cardHolderEntity.CardStatusReasonCode, cardHolderEntity.CardStatusDate, cardHolderEntity.ReplacementWICCardNumber, cardHolderEntity.CardHolderTypeCode, cardHolderEntity.CardHolder, cardHolderEntity.Security)
             Dim benUtility As New TALMEBEX.Services.ObrefenEBTHost.Datasets.ObrefenEBTHostDataUtility
             ' This runs only if the host call returned without an exception, whatever the result
             ' code was.
@@ -143,13 +143,13 @@ Partial Public Class ObrefenEBTHostService
             Case String.IsNullOrWhiteSpace(response)
                 endloop = True
                 ' For a blank response the return code keeps that blank or null value.
-                dispositionCode = "T".PadRight(4) '"NULL response from server"
+                dispositionCode = EBTMessageDisposition.Timeout.PadRight(4) '"NULL response from server"
                 returnCode = response
             Case response.Equals("0000") OrElse response.Equals("0018")
-                dispositionCode = "S".PadRight(4) '"Successful"
+                dispositionCode = EBTMessageDisposition.Success.PadRight(4) '"Successful"
                 returnCode = response
             Case Else
-                dispositionCode = "A".PadRight(4) '"Application"
+                dispositionCode = EBTMessageDisposition.Abnormal.PadRight(4) '"Application"
                 returnCode = response
         End Select
 
@@ -193,7 +193,7 @@ Partial Public Class ObrefenEBTHostService
                     Select Case messageType
                         Case "2000" 'benefit Adjustment
                             Dim adjustBenefit As BenefitEntity = Me.ExtractMessage(Of BenefitEntity)(messageContents)
-                            Dim retResponse As EBTHostResponse(Of String) = AdjustBenefits(sessionId, CByte(4), adjustBenefit)
+                            Dim retResponse As EBTHostResponse(Of String) = AdjustBenefits(sessionId, ConnectedTypes.Offline, adjustBenefit)
                             ' A leading minus sign is removed so that a response like "-0018"
                             ' matches the success codes. A lone "-" is kept as it is.
                             If Not String.IsNullOrWhiteSpace(retResponse.result) AndAlso retResponse.result.Trim.Substring(0, 1) = "-" AndAlso retResponse.result.Length > 1 Then
@@ -282,7 +282,7 @@ Partial Public Class ObrefenEBTHostService
                                     ' The public wrapper throws a FaultException when it fails.
                                     ' That ends the whole resend through the outer Catch, and
                                     ' nothing is returned. Rows already saved stay saved.
-                                    Dim retResponse As EBTHostResponse(Of String) = Me.CreateEBA(sessionId, CByte(4), createEBA)
+                                    Dim retResponse As EBTHostResponse(Of String) = Me.CreateEBA(sessionId, ConnectedTypes.Offline, createEBA)
                                     If Not String.IsNullOrWhiteSpace(retResponse.result) AndAlso retResponse.result.Trim.Substring(0, 1) = "-" AndAlso retResponse.result.Length > 1 Then
                                         retResponse.result = retResponse.result.Substring(1)
                                     End If
@@ -294,7 +294,7 @@ Partial Public Class ObrefenEBTHostService
                                     If loopEnd Then Exit For
                                 Case "1100" 'Update EBA
                                     Dim updateEBA As EBAEntity = Me.ExtractMessage(Of EBAEntity)(messageContents)
-                                    Dim retResponse As EBTHostResponse(Of String) = Me.UpdateEBA(sessionId, CByte(4), updateEBA)
+                                    Dim retResponse As EBTHostResponse(Of String) = Me.UpdateEBA(sessionId, ConnectedTypes.Offline, updateEBA)
                                     If Not String.IsNullOrWhiteSpace(retResponse.result) AndAlso retResponse.result.Trim.Substring(0, 1) = "-" AndAlso retResponse.result.Length > 1 Then
                                         retResponse.result = retResponse.result.Substring(1)
                                     End If
@@ -303,7 +303,7 @@ Partial Public Class ObrefenEBTHostService
                                     If loopEnd Then Exit For
                                 Case "1300" 'Add Card Holder
                                     Dim addCardHolder As CardHolderAddEntity = Me.ExtractMessage(Of CardHolderAddEntity)(messageContents)
-                                    Dim retResponse As EBTHostResponse(Of String) = Me.AddCardHolder(sessionId, CByte(4), addCardHolder)
+                                    Dim retResponse As EBTHostResponse(Of String) = Me.AddCardHolder(sessionId, ConnectedTypes.Offline, addCardHolder)
                                     If Not String.IsNullOrWhiteSpace(retResponse.result) AndAlso retResponse.result.Trim.Substring(0, 1) = "-" AndAlso retResponse.result.Length > 1 Then
                                         retResponse.result = retResponse.result.Substring(1)
                                     End If
@@ -316,7 +316,7 @@ Partial Public Class ObrefenEBTHostService
                                     If loopEnd Then Exit For
                                 Case "1400" 'Update Card Holder
                                     Dim updateCardHolder As CardHolderUpdateEntity = Me.ExtractMessage(Of CardHolderUpdateEntity)(messageContents)
-                                    Dim retResponse As EBTHostResponse(Of String) = Me.UpdateCardHolder(sessionId, CByte(4), updateCardHolder)
+                                    Dim retResponse As EBTHostResponse(Of String) = Me.UpdateCardHolder(sessionId, ConnectedTypes.Offline, updateCardHolder)
                                     If Not String.IsNullOrWhiteSpace(retResponse.result) AndAlso retResponse.result.Trim.Substring(0, 1) = "-" AndAlso retResponse.result.Length > 1 Then
                                         retResponse.result = retResponse.result.Substring(1)
                                     End If
@@ -329,7 +329,7 @@ Partial Public Class ObrefenEBTHostService
                                     If loopEnd Then Exit For
                                 Case "2000" 'Adjust Benefits
                                     Dim adjustBenefit As BenefitEntity = Me.ExtractMessage(Of BenefitEntity)(messageContents)
-                                    Dim retResponse As EBTHostResponse(Of String) = AdjustBenefits(sessionId, CByte(4), adjustBenefit)
+                                    Dim retResponse As EBTHostResponse(Of String) = AdjustBenefits(sessionId, ConnectedTypes.Offline, adjustBenefit)
                                     If Not String.IsNullOrWhiteSpace(retResponse.result) AndAlso retResponse.result.Trim.Substring(0, 1) = "-" AndAlso retResponse.result.Length > 1 Then
                                         retResponse.result = retResponse.result.Substring(1)
                                     End If
@@ -345,7 +345,7 @@ Partial Public Class ObrefenEBTHostService
                             ' trimmed before comparing. Every message type that got an "S" is
                             ' counted here. A type not listed above leaves the disposition empty,
                             ' so it is never counted.
-                            If dispositionCode.Trim.Equals("S".Trim, StringComparison.CurrentCultureIgnoreCase) Then
+                            If dispositionCode.Trim.Equals(EBTMessageDisposition.Success, StringComparison.CurrentCultureIgnoreCase) Then
                                 messagesSucceeded = messagesSucceeded + 1
                             End If
                         Next

@@ -173,19 +173,19 @@ Partial Public Class ObrefenEBTHostService
                                     ' PadRight gives a four character code: "T" followed by
                                     ' three spaces. Only the value from the last attempt is
                                     ' logged.
-                                    strTranType = "T".PadRight(4)
+                                    strTranType = EBTMessageDisposition.Timeout.PadRight(4)
                                     intRetryCount -= 1
                                 Case functionReturnCode.Equals("0000") OrElse functionReturnCode.Equals("0018")
                                     'Success
                                     responseObj.SecurityToken = security.SecurityToken
                                     responseObj.result = bbList
-                                    strTranType = "S".PadRight(4)
+                                    strTranType = EBTMessageDisposition.Success.PadRight(4)
                                     intRetryCount = 0
                                 Case functionReturnCode.Equals("0003") OrElse functionReturnCode.Equals("0011")
                                     'SecurityToken Expired, need to regenerate the token and retry
                                     responseObj.SecurityToken = security.SecurityToken
                                     responseObj.result = bbList
-                                    strTranType = "A".PadRight(4)
+                                    strTranType = EBTMessageDisposition.Abnormal.PadRight(4)
                                     ' SignOn returns the new token, and the code variable is
                                     ' reused to hold it. A blank token leaves the old one in
                                     ' place for the next attempt.
@@ -205,7 +205,7 @@ Partial Public Class ObrefenEBTHostService
                                     'Most probably an inactive EBT Account, so send the result back and Log as a Failure
                                     responseObj.SecurityToken = security.SecurityToken
                                     responseObj.result = bbList
-                                    strTranType = "A".PadRight(4)
+                                    strTranType = EBTMessageDisposition.Abnormal.PadRight(4)
                                     intRetryCount = 0
                             End Select
                         Else
@@ -217,7 +217,7 @@ Partial Public Class ObrefenEBTHostService
                             Dim bbList As New List(Of BenefitBalance)
                             bbList.Add(emptyResponseObject)
                             responseObj.result = bbList
-                            strTranType = "A".PadRight(4)
+                            strTranType = EBTMessageDisposition.Abnormal.PadRight(4)
                             intRetryCount = 0
                         End If
 
@@ -229,7 +229,7 @@ Partial Public Class ObrefenEBTHostService
                         Dim bbList As New List(Of BenefitBalance)
                         bbList.Add(bbE)
                         responseObj.result = bbList
-                        strTranType = "A".PadRight(4)
+                        strTranType = EBTMessageDisposition.Abnormal.PadRight(4)
                         ' serviceExceptionId is passed along so that repeated failures in one
                         ' call are reported with the same id.
                         HandleAggregateExceptions(ex, sessionID, "Obrefen - GetBenefitBalance", serviceExceptionId)
@@ -242,7 +242,7 @@ Partial Public Class ObrefenEBTHostService
                         Dim bbList As New List(Of BenefitBalance)
                         bbList.Add(bbE)
                         responseObj.result = bbList
-                        strTranType = "A".PadRight(4)
+                        strTranType = EBTMessageDisposition.Abnormal.PadRight(4)
                         ' The id returned here is passed into later log calls for this
                         ' request.
                         serviceExceptionId = WriteErrorLogs(ex, sessionID, serviceExceptionId, "Obrefen - GetBenefitBalance")
@@ -379,19 +379,19 @@ Partial Public Class ObrefenEBTHostService
                                     'Need to retry here
                                     responseObj.SecurityToken = security.SecurityToken
                                     responseObj.result = bbList
-                                    strTranType = "T".PadRight(4)
+                                    strTranType = EBTMessageDisposition.Timeout.PadRight(4)
                                     intRetryCount -= 1
                                 Case functionReturnCode.Equals("0000") OrElse functionReturnCode.Equals("0018")
                                     'Success
                                     responseObj.SecurityToken = security.SecurityToken
                                     responseObj.result = bbList
-                                    strTranType = "S".PadRight(4)
+                                    strTranType = EBTMessageDisposition.Success.PadRight(4)
                                     intRetryCount = 0
                                 Case functionReturnCode.Equals("0003") OrElse functionReturnCode.Equals("0011")
                                     'SecurityToken Expired, need to regenerate the token and retry
                                     responseObj.SecurityToken = security.SecurityToken
                                     responseObj.result = bbList
-                                    strTranType = "A".PadRight(4)
+                                    strTranType = EBTMessageDisposition.Abnormal.PadRight(4)
                                     functionReturnCode = objService.SignOn(strUsername, strPassword)
                                     If Not String.IsNullOrWhiteSpace(functionReturnCode) Then
                                         obrefenSecurityAuthorization.SecurityToken = functionReturnCode
@@ -404,7 +404,7 @@ Partial Public Class ObrefenEBTHostService
                                     'Most probably an inactive EBT Account, so send the result back and Log as a Failure
                                     responseObj.SecurityToken = security.SecurityToken
                                     responseObj.result = bbList
-                                    strTranType = "A".PadRight(4)
+                                    strTranType = EBTMessageDisposition.Abnormal.PadRight(4)
                                     intRetryCount = 0
                             End Select
                         Else
@@ -414,7 +414,7 @@ Partial Public Class ObrefenEBTHostService
                             Dim bbList As New List(Of BenefitBalance)
                             bbList.Add(emptyResponseObject)
                             responseObj.result = bbList
-                            strTranType = "A".PadRight(4)
+                            strTranType = EBTMessageDisposition.Abnormal.PadRight(4)
                             intRetryCount = 0
                         End If
 
@@ -426,7 +426,7 @@ Partial Public Class ObrefenEBTHostService
                         Dim bbList As New List(Of BenefitBalance)
                         bbList.Add(bbE)
                         responseObj.result = bbList
-                        strTranType = "A".PadRight(4)
+                        strTranType = EBTMessageDisposition.Abnormal.PadRight(4)
                         HandleAggregateExceptions(ex, sessionID, "Obrefen - GetBenefitBalance", serviceExceptionId)
                         intRetryCount -= 1
                     Catch ex As Exception
@@ -437,7 +437,7 @@ Partial Public Class ObrefenEBTHostService
                         Dim bbList As New List(Of BenefitBalance)
                         bbList.Add(bbE)
                         responseObj.result = bbList
-                        strTranType = "A".PadRight(4)
+                        strTranType = EBTMessageDisposition.Abnormal.PadRight(4)
                         serviceExceptionId = WriteErrorLogs(ex, sessionID, serviceExceptionId, "Obrefen - GetBenefitBalance")
                         intRetryCount -= 1
                     End Try
@@ -447,12 +447,12 @@ Partial Public Class ObrefenEBTHostService
 
             'ConnectedType = 2 Stateless calls and type = 4 Reprocess calls
             'should not be saved in the Message Log.
-            If connectedType <> 2 Then
+            If connectedType <> ConnectedTypes.Online Then
                 Dim responseCode As String = Nothing
                 ' The code logged is the first entry's return code, or Nothing when there is
                 ' no result.
                 If responseObj IsNot Nothing AndAlso responseObj.result IsNot Nothing AndAlso responseObj.result.Count > 0 Then responseCode = responseObj.result(0).FunctionReturnCode
-                If connectedType <> 4 Then Me.SaveTheMessageLog(Of BenefitBalanceEntity)(benefitBalanceEntity, sessionID, incfID, strTranType, responseCode, strResponseContent, security)
+                If connectedType <> ConnectedTypes.Offline Then Me.SaveTheMessageLog(Of BenefitBalanceEntity)(benefitBalanceEntity, sessionID, incfID, strTranType, responseCode, strResponseContent, security)
             End If
 
         Catch ex As EBTMessageLogException

@@ -105,17 +105,17 @@ Partial Public Class ObrefenEBTHostService
                                 Case String.IsNullOrWhiteSpace(misResponseCode)
                                     ebtResponse.SecurityToken = security.SecurityToken
                                     ebtResponse.result = misResponseCode
-                                    logResponseCode = "T".PadRight(4)
+                                    logResponseCode = EBTMessageDisposition.Timeout.PadRight(4)
                                     interfaceTimes = interfaceTimes - 1
                                 Case misResponseCode.Equals("0000") OrElse misResponseCode.Equals("0018")
                                     ebtResponse.SecurityToken = security.SecurityToken
                                     ebtResponse.result = misResponseCode
-                                    logResponseCode = "S".PadRight(4)
+                                    logResponseCode = EBTMessageDisposition.Success.PadRight(4)
                                     interfaceTimes = 0
                                 Case misResponseCode.Equals("0003") OrElse misResponseCode.Equals("0011")
                                     ebtResponse.SecurityToken = security.SecurityToken
                                     ebtResponse.result = misResponseCode
-                                    logResponseCode = "A".PadRight(4)
+                                    logResponseCode = EBTMessageDisposition.Abnormal.PadRight(4)
                                     misResponseCode = serviceMIS.SignOn(interfaceUser, interfacePwd)
                                     If Not String.IsNullOrWhiteSpace(misResponseCode) Then
                                         securityObject.SecurityToken = misResponseCode
@@ -125,21 +125,21 @@ Partial Public Class ObrefenEBTHostService
                                 Case Else
                                     ebtResponse.SecurityToken = security.SecurityToken
                                     ebtResponse.result = misResponseCode
-                                    logResponseCode = "A".PadRight(4)
+                                    logResponseCode = EBTMessageDisposition.Abnormal.PadRight(4)
                                     interfaceTimes = 0
 
                             End Select
                         Catch eAgg As AggregateException
                             ebtResponse.SecurityToken = security.SecurityToken
                             ebtResponse.result = "9999"
-                            logResponseCode = "A".PadRight(4)
+                            logResponseCode = EBTMessageDisposition.Abnormal.PadRight(4)
                             HandleAggregateExceptions(eAgg, sessionID, "Obrefen - UpdateCardHolder", errorID)
                             interfaceTimes = interfaceTimes - 1
 
                         Catch e As Exception
                             ebtResponse.SecurityToken = security.SecurityToken
                             ebtResponse.result = "9999"
-                            logResponseCode = "A".PadRight(4)
+                            logResponseCode = EBTMessageDisposition.Abnormal.PadRight(4)
                             errorID = WriteErrorLogs(e, sessionID, errorID, "Obrefen - UpdateCardHolder")
                             interfaceTimes = interfaceTimes - 1
                         End Try
@@ -191,17 +191,17 @@ Partial Public Class ObrefenEBTHostService
                                 Case String.IsNullOrWhiteSpace(misResponseCode)
                                     ebtResponse.SecurityToken = security.SecurityToken
                                     ebtResponse.result = misResponseCode
-                                    logResponseCode = "T".PadRight(4)
+                                    logResponseCode = EBTMessageDisposition.Timeout.PadRight(4)
                                     interfaceTimes = interfaceTimes - 1
                                 Case misResponseCode.Equals("0000") OrElse misResponseCode.Equals("0018")
                                     ebtResponse.SecurityToken = security.SecurityToken
                                     ebtResponse.result = misResponseCode
-                                    logResponseCode = "S".PadRight(4)
+                                    logResponseCode = EBTMessageDisposition.Success.PadRight(4)
                                     interfaceTimes = 0
                                 Case misResponseCode.Equals("0003") OrElse misResponseCode.Equals("0011")
                                     ebtResponse.SecurityToken = security.SecurityToken
                                     ebtResponse.result = misResponseCode
-                                    logResponseCode = "A".PadRight(4)
+                                    logResponseCode = EBTMessageDisposition.Abnormal.PadRight(4)
                                     misResponseCode = serviceMIS.SignOn(interfaceUser, interfacePwd)
                                     If Not String.IsNullOrWhiteSpace(misResponseCode) Then
                                         securityObject.SecurityToken = misResponseCode
@@ -211,21 +211,21 @@ Partial Public Class ObrefenEBTHostService
                                 Case Else
                                     ebtResponse.SecurityToken = security.SecurityToken
                                     ebtResponse.result = misResponseCode
-                                    logResponseCode = "A".PadRight(4)
+                                    logResponseCode = EBTMessageDisposition.Abnormal.PadRight(4)
                                     interfaceTimes = 0
 
                             End Select
                         Catch eAgg As AggregateException
                             ebtResponse.SecurityToken = security.SecurityToken
                             ebtResponse.result = "9999"
-                            logResponseCode = "A".PadRight(4)
+                            logResponseCode = EBTMessageDisposition.Abnormal.PadRight(4)
                             HandleAggregateExceptions(eAgg, sessionID, "Obrefen - UpdateCardHolder", errorID)
                             interfaceTimes = interfaceTimes - 1
 
                         Catch e As Exception
                             ebtResponse.SecurityToken = security.SecurityToken
                             ebtResponse.result = "9999"
-                            logResponseCode = "A".PadRight(4)
+                            logResponseCode = EBTMessageDisposition.Abnormal.PadRight(4)
                             errorID = WriteErrorLogs(e, sessionID, errorID, "Obrefen - UpdateCardHolder")
                             interfaceTimes = interfaceTimes - 1
                         End Try

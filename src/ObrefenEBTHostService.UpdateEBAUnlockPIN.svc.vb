@@ -37,7 +37,7 @@ Partial Public Class ObrefenEBTHostService
 
         Try
 
-            If connectedType <> 4 Then
+            If connectedType <> ConnectedTypes.Offline Then
 
                 Using sessionService As New Global.TALMEBEX.ActiveSessionService.Services.ActiveSessionService
 
@@ -62,7 +62,7 @@ Partial Public Class ObrefenEBTHostService
 
             Dim diffGramMessage() As Byte = Nothing
 
-            If connectedType = 2 Then
+            If connectedType = ConnectedTypes.Online Then
 
                 Using comp As New GZipCompression(Of EBAEntity)
 
@@ -74,7 +74,7 @@ Partial Public Class ObrefenEBTHostService
 
 
             'this makes the call for every connected type except laptop disconnected (2)
-            If connectedType <> 2 Then
+            If connectedType <> ConnectedTypes.Online Then
                 Dim dtEndPointInfo As DataTable = (New ObrefenEBTHostDataUtility).GetSystemParameters.Tables(0)
 
                 Dim username As String = DirectCast(dtEndPointInfo.Rows(0)(0), String)
@@ -147,19 +147,19 @@ Partial Public Class ObrefenEBTHostService
                                 Case String.IsNullOrWhiteSpace(responseCode) 'is timeout error
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = responseCode
-                                    codeTrace = "T".PadRight(4)
+                                    codeTrace = EBTMessageDisposition.Timeout.PadRight(4)
                                     retries -= 1
                                 Case responseCode.Equals("0000") OrElse _
                                      responseCode.Equals("0018") 'already active
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = responseCode
-                                    codeTrace = "S".PadRight(4)
+                                    codeTrace = EBTMessageDisposition.Success.PadRight(4)
                                     retries = 0
                                 Case responseCode.Equals("0003") OrElse _
                                      responseCode.Equals("0011") 'signon token expired or invalid session
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = responseCode
-                                    codeTrace = "A".PadRight(4)
+                                    codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
                                     responseCode = obrefenObj.SignOn(username, password)
                                     If Not String.IsNullOrWhiteSpace(responseCode) Then
                                         security_comm.SecurityToken = responseCode
@@ -171,7 +171,7 @@ Partial Public Class ObrefenEBTHostService
                                     'Set security and result pass back that failed
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = responseCode
-                                    codeTrace = "A".PadRight(4)
+                                    codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
                                     retries = 0
                             End Select
 
@@ -180,7 +180,7 @@ Partial Public Class ObrefenEBTHostService
 
                             returnObj.SecurityToken = security.SecurityToken
                             returnObj.result = "9999"
-                            codeTrace = "A".PadRight(4)
+                            codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
                             HandleAggregateExceptions(aggEx, sessionID, _
                                                       "Obrefen - UpdateEBA", _
                                                       errorId)
@@ -192,7 +192,7 @@ Partial Public Class ObrefenEBTHostService
                             'Set security and result pass back that failed
                             returnObj.SecurityToken = security.SecurityToken
                             returnObj.result = "9999"
-                            codeTrace = "A".PadRight(4)
+                            codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
 
 
                             errorId = WriteErrorLogs(ex, sessionID, _
@@ -261,19 +261,19 @@ Partial Public Class ObrefenEBTHostService
                                 Case String.IsNullOrWhiteSpace(responseCode) 'is timeout error
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = responseCode
-                                    codeTrace = "T".PadRight(4)
+                                    codeTrace = EBTMessageDisposition.Timeout.PadRight(4)
                                     retries -= 1
                                 Case responseCode.Equals("0000") OrElse _
                                      responseCode.Equals("0018") 'already active
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = responseCode
-                                    codeTrace = "S".PadRight(4)
+                                    codeTrace = EBTMessageDisposition.Success.PadRight(4)
                                     retries = 0
                                 Case responseCode.Equals("0003") OrElse _
                                      responseCode.Equals("0011") 'signon token expired or invalid session
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = responseCode
-                                    codeTrace = "A".PadRight(4)
+                                    codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
                                     responseCode = obrefenObj.SignOn(username, password)
                                     If Not String.IsNullOrWhiteSpace(responseCode) Then
                                         security_comm.SecurityToken = responseCode
@@ -285,7 +285,7 @@ Partial Public Class ObrefenEBTHostService
                                     'Set security and result pass back that failed
                                     returnObj.SecurityToken = security.SecurityToken
                                     returnObj.result = responseCode
-                                    codeTrace = "A".PadRight(4)
+                                    codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
                                     retries = 0
                             End Select
 
@@ -294,7 +294,7 @@ Partial Public Class ObrefenEBTHostService
 
                             returnObj.SecurityToken = security.SecurityToken
                             returnObj.result = "9999"
-                            codeTrace = "A".PadRight(4)
+                            codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
                             HandleAggregateExceptions(aggEx, sessionID, _
                                                       "Obrefen - UpdateEBA", _
                                                       errorId)
@@ -306,7 +306,7 @@ Partial Public Class ObrefenEBTHostService
                             'Set security and result pass back that failed
                             returnObj.SecurityToken = security.SecurityToken
                             returnObj.result = "9999"
-                            codeTrace = "A".PadRight(4)
+                            codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
 
 
                             errorId = WriteErrorLogs(ex, sessionID, _
@@ -318,7 +318,7 @@ Partial Public Class ObrefenEBTHostService
                     CloseHostClient(obrefenObj)
                 End If
 
-                If connectedType <> 4 Then
+                If connectedType <> ConnectedTypes.Offline Then
                     'Response, codetrace, old system id and new systemid
                     SaveTheMessageLog(eBAEntity, _
                                       sessionID, _
@@ -336,7 +336,7 @@ Partial Public Class ObrefenEBTHostService
                 returnObj.result = String.Empty
             End If
 
-            If connectedType = 2 Then
+            If connectedType = ConnectedTypes.Online Then
                 Using disconnect As New DisconnectedDiffgramService
 
                     Dim diffgramEntity As New DisconnectedDiffgramDatasetEntity
@@ -417,7 +417,7 @@ Partial Public Class ObrefenEBTHostService
             unlockPinEntity.eWICCardNumber = eWICCardNumber
             unlockPinEntity.Security = security
 
-            If connectedType = 2 Then
+            If connectedType = ConnectedTypes.Online Then
 
                 Using comp As New GZipCompression(Of UnlockPinEntity)
 
@@ -474,19 +474,19 @@ Partial Public Class ObrefenEBTHostService
                             Case String.IsNullOrWhiteSpace(responseCode) 'is timeout error
                                 returnObj.SecurityToken = security.SecurityToken
                                 returnObj.result = responseCode
-                                codeTrace = "T".PadRight(4)
+                                codeTrace = EBTMessageDisposition.Timeout.PadRight(4)
                                 retries -= 1
                             Case responseCode.Equals("0000") OrElse _
                                  responseCode.Equals("0018") 'Pin Unlock succeeded
                                 returnObj.SecurityToken = security.SecurityToken
                                 returnObj.result = responseCode
-                                codeTrace = "S".PadRight(4)
+                                codeTrace = EBTMessageDisposition.Success.PadRight(4)
                                 retries = 0
                             Case responseCode.Equals("0003") OrElse _
                                  responseCode.Equals("0011") 'signon token expired or invalid session
                                 returnObj.SecurityToken = security.SecurityToken
                                 returnObj.result = responseCode
-                                codeTrace = "A".PadRight(4)
+                                codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
 
                                 responseCode = obrefenObj.SignOn(username, password)
                                 If Not String.IsNullOrWhiteSpace(responseCode) Then
@@ -499,7 +499,7 @@ Partial Public Class ObrefenEBTHostService
                                 'Set security and result pass back that failed
                                 returnObj.SecurityToken = security.SecurityToken
                                 returnObj.result = responseCode
-                                codeTrace = "A".PadRight(4)
+                                codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
                                 retries = 0
                         End Select
 
@@ -509,7 +509,7 @@ Partial Public Class ObrefenEBTHostService
                         'Set security and result pass back that failed
                         returnObj.SecurityToken = security.SecurityToken
                         returnObj.result = "9999"
-                        codeTrace = "A".PadRight(4)
+                        codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
                         HandleAggregateExceptions(aggEx, _
                                                   sessionID, _
                                                   "Obrefen - UnlockPIN", _
@@ -521,7 +521,7 @@ Partial Public Class ObrefenEBTHostService
                         'Set security and result pass back that failed
                         returnObj.SecurityToken = security.SecurityToken
                         returnObj.result = "9999"
-                        codeTrace = "A".PadRight(4)
+                        codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
 
 
                         errorId = WriteErrorLogs(ex, sessionID, errorId, "Obrefen - UnlockPIN")
@@ -565,19 +565,19 @@ Partial Public Class ObrefenEBTHostService
                             Case String.IsNullOrWhiteSpace(responseCode) 'is timeout error
                                 returnObj.SecurityToken = security.SecurityToken
                                 returnObj.result = responseCode
-                                codeTrace = "T".PadRight(4)
+                                codeTrace = EBTMessageDisposition.Timeout.PadRight(4)
                                 retries -= 1
                             Case responseCode.Equals("0000") OrElse _
                                  responseCode.Equals("0018") 'Pin Unlock succeeded
                                 returnObj.SecurityToken = security.SecurityToken
                                 returnObj.result = responseCode
-                                codeTrace = "S".PadRight(4)
+                                codeTrace = EBTMessageDisposition.Success.PadRight(4)
                                 retries = 0
                             Case responseCode.Equals("0003") OrElse _
                                  responseCode.Equals("0011") 'signon token expired or invalid session
                                 returnObj.SecurityToken = security.SecurityToken
                                 returnObj.result = responseCode
-                                codeTrace = "A".PadRight(4)
+                                codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
 
                                 responseCode = obrefenObj.SignOn(username, password)
                                 If Not String.IsNullOrWhiteSpace(responseCode) Then
@@ -590,7 +590,7 @@ Partial Public Class ObrefenEBTHostService
                                 'Set security and result pass back that failed
                                 returnObj.SecurityToken = security.SecurityToken
                                 returnObj.result = responseCode
-                                codeTrace = "A".PadRight(4)
+                                codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
                                 retries = 0
                         End Select
 
@@ -600,7 +600,7 @@ Partial Public Class ObrefenEBTHostService
                         'Set security and result pass back that failed
                         returnObj.SecurityToken = security.SecurityToken
                         returnObj.result = "9999"
-                        codeTrace = "A".PadRight(4)
+                        codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
                         HandleAggregateExceptions(aggEx, _
                                                   sessionID, _
                                                   "Obrefen - UnlockPIN", _
@@ -612,7 +612,7 @@ Partial Public Class ObrefenEBTHostService
                         'Set security and result pass back that failed
                         returnObj.SecurityToken = security.SecurityToken
                         returnObj.result = "9999"
-                        codeTrace = "A".PadRight(4)
+                        codeTrace = EBTMessageDisposition.Abnormal.PadRight(4)
 
 
                         errorId = WriteErrorLogs(ex, sessionID, _
@@ -625,10 +625,10 @@ Partial Public Class ObrefenEBTHostService
 
 
             Select Case connectedType
-                Case 2
+                Case ConnectedTypes.Online
 
 
-                Case 4
+                Case ConnectedTypes.Offline
 
 
                 Case Else

@@ -225,7 +225,7 @@ Partial Public Class ObrefenEBTHostService
         Try
 
             'Validating the SessionId 
-            If connectedType <> 4 Then
+            If connectedType <> ConnectedTypes.Offline Then
                 Using activeSessionService As New ActiveSessionService.Services.ActiveSessionService
                     If Not activeSessionService.IsSessionExist(sessionID) Then
                         IsSessionTimeOut = True
@@ -255,7 +255,7 @@ Partial Public Class ObrefenEBTHostService
             End With
 
             Dim binaryMsg As Byte() = Nothing
-            If connectedType = 2 Then
+            If connectedType = ConnectedTypes.Online Then
                 Using zipCompression As New GZipCompression(Of CardHolderAddEntity)
                     binaryMsg = zipCompression.Compress(cardHolderAdd)
                 End Using
@@ -263,7 +263,7 @@ Partial Public Class ObrefenEBTHostService
             'End of code for logging EBTMessageLog table
 
             'run this code for online and standalone modes only
-            If connectedType <> 2 Then
+            If connectedType <> ConnectedTypes.Online Then
 
                 Dim dtSystemParams = (New ObrefenEBTHostDataUtility).GetSystemParameters.Tables(0)
 
@@ -332,7 +332,7 @@ Partial Public Class ObrefenEBTHostService
 
                                     returnValue.result = ebtHostReturnCode
 
-                                    returnCode = "T".PadRight(4)
+                                    returnCode = EBTMessageDisposition.Timeout.PadRight(4)
 
                                     noOfTries -= 1
 
@@ -341,7 +341,7 @@ Partial Public Class ObrefenEBTHostService
 
                                     returnValue.result = ebtHostReturnCode
 
-                                    returnCode = "S".PadRight(4)
+                                    returnCode = EBTMessageDisposition.Success.PadRight(4)
 
                                     noOfTries = 0
                                 Case ebtHostReturnCode.Equals("0003") OrElse ebtHostReturnCode.Equals("0011")
@@ -351,7 +351,7 @@ Partial Public Class ObrefenEBTHostService
 
                                     returnValue.result = ebtHostReturnCode
 
-                                    returnCode = "A".PadRight(4)
+                                    returnCode = EBTMessageDisposition.Abnormal.PadRight(4)
 
                                     'logon again and try executing the procedure.
                                     ebtHostReturnCode = client.SignOn(username, password)
@@ -373,7 +373,7 @@ Partial Public Class ObrefenEBTHostService
 
                                     returnValue.result = ebtHostReturnCode
 
-                                    returnCode = "A".PadRight(4)
+                                    returnCode = EBTMessageDisposition.Abnormal.PadRight(4)
 
                                     noOfTries = 0
 
@@ -383,7 +383,7 @@ Partial Public Class ObrefenEBTHostService
                             returnValue.SecurityToken = security.SecurityToken
                             returnValue.result = "9999"
 
-                            returnCode = "A".PadRight(4)
+                            returnCode = EBTMessageDisposition.Abnormal.PadRight(4)
 
                             HandleAggregateExceptions(ex, sessionID, "Obrefen - AddCardHolder", errorId)
 
@@ -394,7 +394,7 @@ Partial Public Class ObrefenEBTHostService
                             returnValue.SecurityToken = security.SecurityToken
                             returnValue.result = "9999"
 
-                            returnCode = "A".PadRight(4)
+                            returnCode = EBTMessageDisposition.Abnormal.PadRight(4)
 
                             'Begin logging - Write the inner exceptions to system exceptions table
                             errorId = WriteErrorLogs(ex, sessionID, errorId, "Obrefen - AddCardHolder")
@@ -459,7 +459,7 @@ Partial Public Class ObrefenEBTHostService
 
                                     returnValue.result = ebtHostReturnCode
 
-                                    returnCode = "T".PadRight(4)
+                                    returnCode = EBTMessageDisposition.Timeout.PadRight(4)
 
                                     noOfTries -= 1
 
@@ -468,7 +468,7 @@ Partial Public Class ObrefenEBTHostService
 
                                     returnValue.result = ebtHostReturnCode
 
-                                    returnCode = "S".PadRight(4)
+                                    returnCode = EBTMessageDisposition.Success.PadRight(4)
 
                                     noOfTries = 0
                                 Case ebtHostReturnCode.Equals("0003") OrElse ebtHostReturnCode.Equals("0011")
@@ -478,7 +478,7 @@ Partial Public Class ObrefenEBTHostService
 
                                     returnValue.result = ebtHostReturnCode
 
-                                    returnCode = "A".PadRight(4)
+                                    returnCode = EBTMessageDisposition.Abnormal.PadRight(4)
 
                                     'logon again and try executing the procedure.
                                     ebtHostReturnCode = ws.SignOn(username, password)
@@ -500,7 +500,7 @@ Partial Public Class ObrefenEBTHostService
 
                                     returnValue.result = ebtHostReturnCode
 
-                                    returnCode = "A".PadRight(4)
+                                    returnCode = EBTMessageDisposition.Abnormal.PadRight(4)
 
                                     noOfTries = 0
 
@@ -510,7 +510,7 @@ Partial Public Class ObrefenEBTHostService
                             returnValue.SecurityToken = security.SecurityToken
                             returnValue.result = "9999"
 
-                            returnCode = "A".PadRight(4)
+                            returnCode = EBTMessageDisposition.Abnormal.PadRight(4)
 
                             HandleAggregateExceptions(ex, sessionID, "Obrefen - AddCardHolder", errorId)
 
@@ -521,7 +521,7 @@ Partial Public Class ObrefenEBTHostService
                             returnValue.SecurityToken = security.SecurityToken
                             returnValue.result = "9999"
 
-                            returnCode = "A".PadRight(4)
+                            returnCode = EBTMessageDisposition.Abnormal.PadRight(4)
 
                             'Begin logging - Write the inner exceptions to system exceptions table
                             errorId = WriteErrorLogs(ex, sessionID, errorId, "Obrefen - AddCardHolder")
@@ -535,7 +535,7 @@ Partial Public Class ObrefenEBTHostService
                     CloseHostClient(ws)
                 End If
 
-                If connectedType <> 4 Then
+                If connectedType <> ConnectedTypes.Offline Then
                     SaveTheMessageLog(cardHolderAdd, _
                                       sessionID, _
                                       incfID, _
@@ -554,7 +554,7 @@ Partial Public Class ObrefenEBTHostService
             End If
             'end of code to execute only online and standalone modes
 
-            If connectedType = 2 Then
+            If connectedType = ConnectedTypes.Online Then
                 'diffgram logging
 
                 Using diffgramService As New DisconnectedDiffgramService
@@ -612,7 +612,7 @@ Partial Public Class ObrefenEBTHostService
         Try
 
             'Validating the SessionId 
-            If connectedType <> 4 Then
+            If connectedType <> ConnectedTypes.Offline Then
                 Using activeSessionService As New ActiveSessionService.Services.ActiveSessionService
                     If Not activeSessionService.IsSessionExist(sessionID) Then
                         IsSessionTimeOut = True
@@ -660,7 +660,7 @@ Partial Public Class ObrefenEBTHostService
         Try
 
             'Validating the SessionId 
-            If connectedType <> 4 Then
+            If connectedType <> ConnectedTypes.Offline Then
                 Using activeSessionService As New ActiveSessionService.Services.ActiveSessionService
                     If Not activeSessionService.IsSessionExist(sessionID) Then
                         IsSessionTimeOut = True
