@@ -10,9 +10,7 @@ Partial Public Class ObrefenEBTHostService
         Dim errorID As Integer = 0
         Dim sessionExpired As Boolean = False
         Try
-            'Step 1 retrieve the date and call the MIS
-
-            '01. Validate Session
+            'Validate Session
             If connectedType <> ServiceModel.ConnectedTypes.Offline Then
                 Using active As New ActiveSessionService.Services.ActiveSessionService
                     If active.IsSessionExist(sessionID) = False Then
@@ -26,7 +24,7 @@ Partial Public Class ObrefenEBTHostService
                 End If
             End If
 
-            '02. Parameters 
+            'Parameters
             Dim parameters As BusinessObjects.CardHolderUpdateEntity = New BusinessObjects.CardHolderUpdateEntity
             parameters.IncfId = incfID
             parameters.HouseholdId = householdId
@@ -40,14 +38,12 @@ Partial Public Class ObrefenEBTHostService
             parameters.Security = security
 
             Dim messageCompress() As Byte = Nothing
-            '03. If online then compress
+            'If online then compress
             If connectedType = ServiceModel.ConnectedTypes.Online Then
                 Using compress As New Microsoft.ServiceModel.Samples.GZipCompression(Of BusinessObjects.CardHolderUpdateEntity)
                     messageCompress = compress.Compress(parameters)
                 End Using
             End If
-
-            'Step. 2 Connecting the TALMEBEX Web services
 
             If connectedType <> ServiceModel.ConnectedTypes.Online Then
                 Dim systemParameters = New Datasets.ObrefenEBTHostDataUtility().GetSystemParameters().Tables(0)
@@ -61,7 +57,6 @@ Partial Public Class ObrefenEBTHostService
                 interfaceTimes = interfaceTimes + 1
 
                 If My.Settings.UseServiceReference Then
-                    '01. Using Test or Production Settings
                     Dim cardHolderPerson As New ObrefenMISIntrfaceService.CardholderPersonObject
                     With cardHolderPerson
                         .FirstName = cardHolder.FirstName
@@ -83,10 +78,10 @@ Partial Public Class ObrefenEBTHostService
                         .MessageDateAndTime = security.MessageDateAndTime
                         .SecurityToken = security.SecurityToken
                     End With
-                    '02. Using Interface Service and sign-on
+                    'Using Interface Service and sign-on
                     Dim serviceMIS As ObrefenMISIntrfaceService.MISInterfaceClient
                     serviceMIS = New ObrefenMISIntrfaceService.MISInterfaceClient()
-                    '03. Walk through the loop
+                    'Walk through the loop
                     While interfaceTimes > 0
                         Try
                             Dim updateCardHolderReturn As Task(Of String) = Task.Factory.StartNew(Function() serviceMIS.UpdateCardHolder(householdId, eWICCardNUmber, cardStatusCode, cardStatusReasonCode, cardStatusDate, replacementWICCardNumber, cardHolderTypeCode, cardHolderPerson, securityObject))
@@ -147,7 +142,6 @@ Partial Public Class ObrefenEBTHostService
                     CloseHostClient(serviceMIS)
 
                 Else
-                    '01. Using Test or Production Settings
                     Dim cardHolderPerson As New CardholderPersonObject
                     With cardHolderPerson
                         .FirstName = cardHolder.FirstName
@@ -169,11 +163,11 @@ Partial Public Class ObrefenEBTHostService
                         .MessageDateAndTime = security.MessageDateAndTime
                         .SecurityToken = security.SecurityToken
                     End With
-                    '02. Using Interface Service and sign-on
+                    'Using Interface Service and sign-on
                     Dim serviceMIS As MISInterfaceService
                     serviceMIS = New MISInterfaceService
                     serviceMIS.Url = interfaceURL
-                    '03. Walk through the loop
+                    'Walk through the loop
                     While interfaceTimes > 0
                         Try
                             Dim updateCardHolderReturn As Task(Of String) = Task.Factory.StartNew(Function() serviceMIS.UpdateCardHolder(householdId, eWICCardNUmber, cardStatusCode, cardStatusReasonCode, cardStatusDate, replacementWICCardNumber, cardHolderTypeCode, cardHolderPerson, securityObject))
@@ -238,7 +232,7 @@ Partial Public Class ObrefenEBTHostService
                     SaveTheMessageLog(Of BusinessObjects.CardHolderUpdateEntity)(parameters, sessionID, incfID, logResponseCode, ebtResponse.result, Nothing, security)
                 End If
             Else
-                '01 . Write disconnected services.
+                'Write disconnected services.
                 ebtResponse.SecurityToken = security.SecurityToken
                 ebtResponse.result = String.Empty
             End If
