@@ -2,7 +2,6 @@ Imports System.ServiceModel
 Imports System.Collections.Generic
 Imports System.CodeDom.Compiler
 
-Imports TALMEBEX.Services.DisconnectedDiffgram
 Imports TALMEBEX.Services.ObrefenEBTHost.BusinessObjects
 Imports TALMEBEX.Services.Base.BusinessObjects
 

@@ -4,18 +4,11 @@ Imports TALMEBEX.Services.ObrefenEBTHost.Datasets
 Imports ObrefenEBTHostBO = TALMEBEX.Services.ObrefenEBTHost.BusinessObjects
 Imports System.Security.Cryptography
 Imports TALMEBEX.ErrorLoggingServices
-Imports TALMEBEX.Services.ObrefenEBTHost.Classes
 Imports System.ServiceModel
-Imports TALMEBEX.Services.ObrefenEBTHost.ObrefenEBTHostDAL
-Imports ObrefenEBTHostDAL = TALMEBEX.Services.ObrefenEBTHost.ObrefenEBTHostDAL
-Imports TALMEBEX.Services.ObrefenEBTHost.Utils
 Imports System.Collections.Generic
-Imports TALMEBEX.Compression
 Imports System.Web.Services.Protocols
 Imports System.Xml.Serialization
-Imports DisconnectedDiffgramBO = TALMEBEX.Services.DisconnectedDiffgram.BusinessObjects
 Imports System.Threading.Tasks
-Imports TALMEBEX.Services.ObrefenEBTHost.Configuration.ObrefenBusinessRules
 Imports System.Linq
 
 Partial Public Class ObrefenEBTHostService

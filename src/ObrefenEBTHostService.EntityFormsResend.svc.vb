@@ -1,16 +1,9 @@
 Imports System.Data.SqlClient
-Imports TALMEBEX.ObrefenEBTHost.Datasets
-Imports TALMEBEX.ObrefenEBTHost.BusinessObjects
 Imports TALMEBEX.Services.ObrefenEBTHost.BusinessObjects
 Imports TALMEBEX.Services.ObrefenEBTHost.Datasets
-Imports TALMEBEX.Services.Common.BusinessObjects
-Imports TALMEBEX.Services.CardholderDisburse
-Imports TALMEBEX.Services.ActiveSession
 Imports ObrefenEBTHostBO = TALMEBEX.Services.ObrefenEBTHost.BusinessObjects
 Imports EDelivery = TALMEBEX.Services.ObrefenEBTHost.BusinessObjects
 Imports System.IO.Compression
-Imports TALMEBEX.Services.ObrefenEBTHost.Datasets.Disconnected.BusinessObjects
-Imports TALMEBEX.Services.Common
 Imports TALMEBEX.Services.Disconnected.BusinessObjects
 Imports System.ServiceModel
 

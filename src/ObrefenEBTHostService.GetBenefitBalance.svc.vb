@@ -1,13 +1,9 @@
 #Region "Imports"
 
-Imports TALMEBEX.ObrefenEBTHost.Services.ObrefenMISSTAROACService
 Imports TALMEBEX.Services.Base.BusinessObjects
-Imports TALMEBEX.Services.Extensions
 Imports TALMEBEX.Services.ObrefenEBTHost.BusinessObjects
 Imports TALMEBEX.Services.ObrefenEBTHost.Datasets
 Imports System.ServiceModel
-
-Imports TALMEBEX.Services.ObrefenEBTHost.Web.Utils
 
 #End Region
 

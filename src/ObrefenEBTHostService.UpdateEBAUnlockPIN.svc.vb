@@ -6,7 +6,6 @@ Imports TALMEBEX.Services.ObrefenEBTHost.Datasets
 Imports TALMEBEX.Disconnected.Services
 Imports TALMEBEX.Services.ObrefenEBTHost.BusinessObjects
 Imports TALMEBEX.Services.Base.BusinessObjects
-Imports TALMEBEX.Services.ObrefenEBTHost.BusinessObjects.EBTMessage.eWIC
 Imports TALMEBEX.ErrorLoggingServices.Services
 
 ''' <summary>
