@@ -90,8 +90,8 @@ Partial Public Class ObrefenEBTHostService
                         If searchResult IsNot Nothing Then
                             Dim result As List(Of ObrefenEBTHostBO.CardholderSearchResult) = New List(Of ObrefenEBTHostBO.CardholderSearchResult)
                             For Each item In searchResult
-                                Dim tempObj As New CardholderSearchResult
-                                With tempObj
+                                Dim cardholderResult As New CardholderSearchResult
+                                With cardholderResult
                                     .FunctionReturnCode = item.FunctionReturnCode
                                     .HouseholdID = item.HouseholdID
                                     .eWICCardNumber = item.eWICCardNumber
@@ -113,7 +113,7 @@ Partial Public Class ObrefenEBTHostService
                                     End If
 
                                 End With
-                                result.Add(tempObj)
+                                result.Add(cardholderResult)
                             Next
                             searchResult = Nothing
                             serviceResponseCode = result(0).FunctionReturnCode
@@ -149,11 +149,11 @@ Partial Public Class ObrefenEBTHostService
                             End Select
                         Else
                             response.SecurityToken = security.SecurityToken
-                            Dim temp As New ObrefenEBTHostBO.CardholderSearchResult
-                            temp.FunctionReturnCode = "9999"
-                            Dim tempList As New List(Of ObrefenEBTHostBO.CardholderSearchResult)
-                            tempList.Add(temp)
-                            response.result = tempList
+                            Dim emptyResult As New ObrefenEBTHostBO.CardholderSearchResult
+                            emptyResult.FunctionReturnCode = "9999"
+                            Dim emptyResultList As New List(Of ObrefenEBTHostBO.CardholderSearchResult)
+                            emptyResultList.Add(emptyResult)
+                            response.result = emptyResultList
                             status = EBTMessageDisposition.Abnormal.PadRight(4)
                             EBTHostRetryCount = 0
                         End If
@@ -216,8 +216,8 @@ Partial Public Class ObrefenEBTHostService
                             serializedResponse = SerializeTheResponse(Of CardholderSearchResultObject())(searchResult)
                             Dim result As List(Of ObrefenEBTHostBO.CardholderSearchResult) = New List(Of ObrefenEBTHostBO.CardholderSearchResult)
                             For Each item In searchResult
-                                Dim tempObj As New CardholderSearchResult
-                                With tempObj
+                                Dim cardholderResult As New CardholderSearchResult
+                                With cardholderResult
                                     .FunctionReturnCode = item.FunctionReturnCode
                                     .HouseholdID = item.HouseholdID
                                     .eWICCardNumber = item.eWICCardNumber
@@ -238,7 +238,7 @@ Partial Public Class ObrefenEBTHostService
                                         End With
                                     End If
                                 End With
-                                result.Add(tempObj)
+                                result.Add(cardholderResult)
                             Next
                             serviceResponseCode = result(0).FunctionReturnCode
                             Select Case True
@@ -273,11 +273,11 @@ Partial Public Class ObrefenEBTHostService
                             End Select
                         Else
                             response.SecurityToken = security.SecurityToken
-                            Dim temp As New ObrefenEBTHostBO.CardholderSearchResult
-                            temp.FunctionReturnCode = "9999"
-                            Dim tempList As New List(Of ObrefenEBTHostBO.CardholderSearchResult)
-                            tempList.Add(temp)
-                            response.result = tempList
+                            Dim emptyResult As New ObrefenEBTHostBO.CardholderSearchResult
+                            emptyResult.FunctionReturnCode = "9999"
+                            Dim emptyResultList As New List(Of ObrefenEBTHostBO.CardholderSearchResult)
+                            emptyResultList.Add(emptyResult)
+                            response.result = emptyResultList
                             status = EBTMessageDisposition.Abnormal.PadRight(4)
                             EBTHostRetryCount = 0
                         End If
